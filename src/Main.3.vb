@@ -6,10 +6,9 @@ Imports System.IO
 ''' Acute non-cancer hazard index calculations. Both routines read the module state below and expect
 ''' it to be set before they are called.
 ''' </summary>
-Module Main
+Partial Module Main
 #Region "  Declarations "
 
-    Dim FileInputName As String
     Dim OutputPath As String
     Dim Title As String
 
@@ -25,18 +24,11 @@ Module Main
     ''' </summary>
     Dim TotalRec As Long
     Dim ScenarioUD As String
-    Dim version As String
-    Dim currdate As String
 
     ''' <summary>
     ''' Path of the comma-delimited concentration list used for non-AERMOD input.
     ''' </summary>
     Dim GLCList As String
-
-    ''' <summary>
-    ''' Collects messages naming the output files written.
-    ''' </summary>
-    Dim sboutlog As System.Text.StringBuilder
 #End Region
 
     ''' <summary>

@@ -204,8 +204,8 @@ Partial Module Main
                             tempvarDBRType1 = "RMP"
                         ElseIf DBRType1 = "LongTerm24HR" Then
                             tempvarDBRType1 = "LongTerm24HR"
-                        ElseIf DBRType1 = "SendentaryPassive8HR" Then
-                            tempvarDBRType1 = "SendentaryPassive8HR"
+                        ElseIf DBRType1 = "SedentaryPassive8HR" Then
+                            tempvarDBRType1 = "SedentaryPassive8HR"
                         ElseIf DBRType1 = "Light8HR" Then
                             tempvarDBRType1 = "Light8HR"
                         ElseIf DBRType1 = "Moderate8HR" Then

@@ -76,8 +76,8 @@ Partial Module Main
                     En_Age_G = "RMP"
                 ElseIf DBRType1 = "LongTerm24HR" Then
                     En_Age_G = "LongTerm24HR"
-                ElseIf DBRType1 = "SendentaryPassive8HR" Then
-                    En_Age_G = "SendentaryPassive8HR"
+                ElseIf DBRType1 = "SedentaryPassive8HR" Then
+                    En_Age_G = "SedentaryPassive8HR"
                 ElseIf DBRType1 = "Light8HR" Then
                     En_Age_G = "Light8HR"
                 ElseIf DBRType1 = "Moderate8HR" Then

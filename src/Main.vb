@@ -180,4 +180,37 @@ Partial Module Main
     Private rectArrayPathway(,) As String 'Initiate the array that will hold the pathway list
     Private outlog As String
 
+    ''' <summary>
+    ''' Sets the [Global].ged values: the years of exposure that fall in each age bin. A negative
+    ''' StartAge adds the third trimester (0.25 years); the 2-9 and 16-30 bins are used when the
+    ''' exposure ends by age 9 and 30, the 2-16 and 16-70 bins otherwise.
+    ''' </summary>
+    Public Sub EDBinDistributions(StartAge As Single, ExposureDuration As Single)
+        Dim a As Single = Math.Max(StartAge, 0)
+        Dim e As Single = a + ExposureDuration
+        ged3rdTrimester = If(StartAge < 0, 0.25, 0)
+        ged0to2 = Overlap(a, e, 0, 2)
+        ged2to9 = If(e <= 9, Overlap(a, e, 2, 9), 0)
+        ged2to16 = If(e <= 9, 0, Overlap(a, e, 2, 16))
+        ged16to30 = If(e <= 30, Overlap(a, e, 16, 30), 0)
+        ged16to70 = If(e <= 30, 0, Overlap(a, e, 16, 70))
+    End Sub
+
+    'Length of the overlap of [a, e) with [low, high)
+    Private Function Overlap(a As Single, e As Single, low As Single, high As Single) As Single
+        Return Math.Max(0, Math.Min(e, high) - Math.Max(a, low))
+    End Function
+
+    ''' <summary>
+    ''' Counts the receptor records, the lines not starting with "*", in the first pollutant's plot
+    ''' file.
+    ''' </summary>
+    Public Function GetTotalNoReceptor() As Long
+        Dim count As Long = 0
+        For Each line As String In File.ReadLines(rectArrayGLCs(0, 0))
+            If Left(line, 1) <> "*" Then count = count + 1
+        Next
+        Return count
+    End Function
+
 End Module
