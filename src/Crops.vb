@@ -59,7 +59,7 @@ Module Crops
     ''' A crop's results: Intercept and Weathering set its share of the deposition (Pathway.CropConc),
     ''' HighEnd and Mean its intake rates, L the home-grown fraction. Any exception gives all zeros.
     ''' </summary>
-    Private Function CropCalc(ByVal Tier2 As Boolean, ByVal Conc As Double, ByVal CPF As Single, ByVal RecType As String, ByVal WorkerEF As Single, ByVal SD As Single, ByVal DepRate As Single, ByVal IntakePercentile As String, ByVal MMIntakePercentile As String, ByVal HalfLife As Single, ByVal GRAF As Single, ByVal UF2 As Single, ByVal L As Single, ByVal Intercept As Single, ByVal Weathering As Single, ByVal HighEnd As Single(), ByVal Mean As Single()) As Double()
+    Private Function CropCalc(ByVal Tier2 As Boolean, ByVal Conc As Double, ByVal CPF As Single, ByVal RecType As String, ByVal WorkerEF As Single, ByVal SD As Single, ByVal DepRate As Single, ByVal IntakePercentile As String, ByVal MMIntakePercentile As String, ByVal HalfLife As Single, ByVal GRAF As Single, ByVal UF2 As Single, ByVal L As Single, ByVal Intercept As Double, ByVal Weathering As Double, ByVal HighEnd As Single(), ByVal Mean As Single()) As Double()
         Try
             Dim EF As Integer = ExposureFrequency(Tier2, RecType, WorkerEF)
             Dim Ccrop As Double = CropConc(Conc, DepRate, SoilConc(Tier2, Conc, SD, DepRate, HalfLife), UF2, Intercept, Weathering)

@@ -63,7 +63,7 @@ Module Pathway
     ''' The share is Intercept / 0.2 * (1 - e^-Weathering) of the daily deposition: leafy (0.2,
     ''' 4.5) about 0.989, exposed (0.1, 9) 0.49994, protected and root 0.
     ''' </summary>
-    Function CropConc(ByVal Conc As Double, ByVal DepRate As Single, ByVal base_ratio As Double, ByVal UF2 As Single, ByVal Intercept As Single, ByVal Weathering As Single) As Double
+    Function CropConc(ByVal Conc As Double, ByVal DepRate As Single, ByVal base_ratio As Double, ByVal UF2 As Single, ByVal Intercept As Double, ByVal Weathering As Double) As Double
         Dim Csoil As Double = Conc * DepRate * 86400
         Return Csoil * Intercept / 0.2 * (1 - Math.Exp(-Weathering)) + base_ratio * UF2
     End Function
