@@ -962,7 +962,7 @@ Partial Module Main
 
             ' For "All" no rows were written to the by-source file, so it is deleted.
             If SrcName <> "All" Then
-                sboutlog.AppendLine("Cancer risk total by receptor and source saved to: " & OutputPath & "\CancerRiskSumByRec.csv")
+                sboutlog.AppendLine("Cancer risk total by receptor and source saved to: " & OutputPath & "\" & Title & "CancerRiskSumByRecBySrc.csv")
             Else
                 System.IO.File.Delete(OutputPath & "\" & Title & "CancerRiskSumByRecBySrc.csv")
             End If
