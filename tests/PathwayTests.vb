@@ -50,7 +50,7 @@ Public Class PathwayTests
             s.SetValue("Pathways/" & body & "/VolumeChangesPerYear", "12")
         Next
         For Each f As String In {"HumanWater/FractionFromContamSource", "BeefDairyWater/FractionFromContamSourceBeef", "BeefDairyWater/FractionFromContamSourceDairy",
-                                 "PigChickenEggsWater/FractionFromContamSourcePig", "PigChickenEggsWater/FractionFromContamSourceChicken",
+                                 "PigChickenEggsWater/FractionFromContamSourcePig", "PigChickenEggsWater/FractionFromContamSourceChicken", "PigChickenEggsWater/FractionFromContamSourceEggs", "Egg/FractionFeedOnsiteContaminated",
                                  "Pig/FractionFeedOnsiteContaminated", "Pig/Leafy", "Chicken/FractionFeedOnsiteContaminated", "Chicken/Leafy"}
             s.SetValue("Pathways/" & f, "1")
         Next
@@ -59,12 +59,13 @@ Public Class PathwayTests
         Next
         s.SetValue("Pathways/Pig/FractionEatenOffGround", "0.5")
         s.SetValue("Pathways/Chicken/FractionEatenOffGround", "0.05")
-        For Each h As String In {"Homegrown/Leafy", "Homegrown/Exposed", "Homegrown/Protected", "Homegrown/Root", "AnimalFractions/Beef", "AnimalFractions/Dairy", "AnimalFractions/Pork", "AnimalFractions/Poultry"}
+        s.SetValue("Pathways/Egg/FractionEatenOffGround", "0.05")
+        For Each h As String In {"Homegrown/Leafy", "Homegrown/Exposed", "Homegrown/Protected", "Homegrown/Root", "AnimalFractions/Beef", "AnimalFractions/Dairy", "AnimalFractions/Pork", "AnimalFractions/Poultry", "AnimalFractions/Eggs"}
             s.SetValue("Pathways/" & h, "0.1")
         Next
         Dim p0 As String() = s.AddPollutant({1, 2, 0.5})
         For Each c In {(4, "2"), (74, "700"), (75, "1"), (78, "0.03"), (65, "0.01"), (66, "0.005"), (67, "0.002"), (68, "0.004"),
-                       (69, "0.002"), (71, "0.003"), (72, "0.001"), (73, "0.005"), (94, "0.5"), (95, "0.2")}
+                       (69, "0.002"), (70, "0.02"), (71, "0.003"), (72, "0.001"), (73, "0.005"), (94, "0.5"), (95, "0.2")}
             p0(c.Item1) = c.Item2
         Next
         s.PathwayConc(0) = {Water, 0, Water}
@@ -111,9 +112,11 @@ Public Class PathwayTests
     <InlineData("Dairy", "DAIRY", 0.002, 122, 80, 22, 0.05, 1, 20, 95, 45, 35, 20, 14)>
     <InlineData("Pig", "PIG", 0.005, 8.2, 8.7, 3.4, 0.04, 0.5, 1.6, 3.3, 2.4, 2.0, 1.6, 1.3)>
     <InlineData("Chicken", "CHICKEN", 0.003, 0.4, 0.23, 0.12, 0.02, 0.05, 2.4, 5.4, 3.8, 3.2, 2.4, 2.0)>
+    <InlineData("Egg", "EGG", 0.02, 0.4, 0.23, 0.12, 0.02, 0.05, 4.2, 15, 9.4, 8.1, 4.2, 3.4)>
     Public Sub FarmAnimals(Pathway As String, Name As String, Tco As Double, Air As Double, Drink As Double, Feed As Double, SoilShare As Double, Ground As Double, F0 As Double, F1 As Double, F2 As Double, F3 As Double, F4 As Double, F5 As Double)
         ' Cattle graze the pasture of the receptor file (0.1, also their air); pigs and chickens
-        ' eat leafy feed grown in the 1 ug/m3 air.
+        ' eat leafy feed grown in the 1 ug/m3 air (as do the hens of the eggs, whose computation
+        ' Pork and Poultry share).
         Dim conc As Double = If(Air > 100, Water, 1)
         Dim pasture As Double = conc * Dep * 86400 * (1 - Math.Exp(-4.5)) + Soil(conc, 0.15) * 0.01
         Dim tissue As Double = Tco * (Air * conc + Drink * WaterBody(Water) + Feed * pasture + Feed * Ground * SoilShare * Soil(conc, 0.15))
