@@ -33,6 +33,7 @@ Public Class MainTests
     <Fact>
     Public Sub MissingInputFileIsLogged()
         Dim s As New Scenario("All")
+        File.Delete("/Output.txt")
         Assert.Contains("Error Reading Input File", s.Run("missing.xml"))
         ' OutputPath and Title are not read yet, so the log goes to "\Output.txt".
         Assert.Contains("Error Reading Input File", File.ReadAllText("/Output.txt"))
