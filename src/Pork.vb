@@ -1,6 +1,6 @@
 ''' <summary>
-''' Pork: Eggs.vb's computation (FarmAnimalCalc) with the pig's constants and the pork intake
-''' rates. Failures come back as zeros.
+''' Pork: FarmAnimalCalc of Pathway.vb, the computation taken from Eggs.vb's, with the pig's
+''' constants and the pork intake rates. Failures come back as zeros.
 ''' </summary>
 Module Pork
     'Pork.vb

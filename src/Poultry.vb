@@ -1,6 +1,6 @@
 ''' <summary>
-''' Poultry: Eggs.vb's computation (FarmAnimalCalc) with its own chicken constants and the poultry
-''' intake rates. Failures come back as zeros.
+''' Poultry: FarmAnimalCalc of Pathway.vb, the computation taken from Eggs.vb's, with Eggs.vb's
+''' chicken constants and the poultry intake rates. Failures come back as zeros.
 ''' </summary>
 Module Poultry
     'Poultry.vb

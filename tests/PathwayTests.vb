@@ -115,8 +115,7 @@ Public Class PathwayTests
     <InlineData("Egg", "EGG", 0.02, 0.4, 0.23, 0.12, 0.02, 0.05, 4.2, 15, 9.4, 8.1, 4.2, 3.4)>
     Public Sub FarmAnimals(Pathway As String, Name As String, Tco As Double, Air As Double, Drink As Double, Feed As Double, SoilShare As Double, Ground As Double, F0 As Double, F1 As Double, F2 As Double, F3 As Double, F4 As Double, F5 As Double)
         ' Cattle graze the pasture of the receptor file (0.1, also their air); pigs and chickens
-        ' eat leafy feed grown in the 1 ug/m3 air (as do the hens of the eggs, whose computation
-        ' Pork and Poultry share).
+        ' eat leafy feed grown in the 1 ug/m3 air, as do the hens of the eggs.
         Dim conc As Double = If(Air > 100, Water, 1)
         Dim pasture As Double = conc * Dep * 86400 * (1 - Math.Exp(-4.5)) + Soil(conc, 0.15) * 0.01
         Dim tissue As Double = Tco * (Air * conc + Drink * WaterBody(Water) + Feed * pasture + Feed * Ground * SoilShare * Soil(conc, 0.15))
