@@ -1,6 +1,6 @@
 ''' <summary>
 ''' Beef: cattle breathe the air, drink the water body and graze the pasture and its soil. Failures
-''' come back as zeros.
+''' go on to the caller.
 ''' </summary>
 Module Beef
     'Beef.vb
@@ -24,7 +24,7 @@ Module Beef
     ''' <summary>
     ''' The risks of beef or dairy: Cancer, ChronicDose, MMCancerDose and MMChronicDose. Da_j,
     ''' Da_sv and UCF2 are the animal's daily air, water and feed intake, VF_dp the soil share of
-    ''' its diet. Any exception, such as a missing Tier 2 node, gives all zeros.
+    ''' its diet. Any exception, such as a missing Tier 2 node, goes on to the caller.
     ''' </summary>
     Function CattleCalc(ByVal Tier2 As Boolean, ByVal Conc As Double, ByVal waterConc As Double, ByVal CPF As Single, ByVal RecType As String, ByVal WorkerEF As Single, ByVal SD As Single, ByVal DepRate As Single, ByVal IntakePercentile As String, ByVal MMIntakePercentile As String, ByVal HalfLife As Single, ByVal GRAF As Single, ByVal SA As Single, ByVal WV As Single, ByVal VC As Single, ByVal FSW As Single, ByVal LFeed As Single, ByVal LGrazing As Single, ByVal L As Single, ByVal UF2 As Single, ByVal Tco As Single,
                         ByVal Da_j As Single, ByVal Da_sv As Single, ByVal UCF2 As Single, ByVal VF_dp As Single, ByVal HighEnd As Single(), ByVal Mean As Single()) As Double()
@@ -39,7 +39,7 @@ Module Beef
 
             Return AgeGroupRisk(BVf * GRAF * L * 10 ^ -6, Rates(IntakePercentile, HighEnd, Mean), Rates(MMIntakePercentile, HighEnd, Mean)(4), EF, CPF)
         Catch ex As Exception
-            Return New Double(3) {}
+            Throw
         End Try
     End Function
 

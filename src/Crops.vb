@@ -1,6 +1,6 @@
 ''' <summary>
 ''' Home-grown crops: leafy, exposed, protected and root crops take up the deposition and the soil
-''' concentration as Eggs.vb's feed crops do. Failures come back as zeros.
+''' concentration as Eggs.vb's feed crops do. Failures go on to the caller.
 ''' </summary>
 Module Crops
     'Crops.vb
@@ -57,7 +57,7 @@ Module Crops
 
     ''' <summary>
     ''' A crop's results: Intercept and Weathering set its share of the deposition (Pathway.CropConc),
-    ''' HighEnd and Mean its intake rates, L the home-grown fraction. Any exception gives all zeros.
+    ''' HighEnd and Mean its intake rates, L the home-grown fraction. Any exception goes on to the caller.
     ''' </summary>
     Private Function CropCalc(ByVal Tier2 As Boolean, ByVal Conc As Double, ByVal CPF As Single, ByVal RecType As String, ByVal WorkerEF As Single, ByVal SD As Single, ByVal DepRate As Single, ByVal IntakePercentile As String, ByVal MMIntakePercentile As String, ByVal HalfLife As Single, ByVal GRAF As Single, ByVal UF2 As Single, ByVal L As Single, ByVal Intercept As Double, ByVal Weathering As Double, ByVal HighEnd As Single(), ByVal Mean As Single()) As Double()
         Try
@@ -65,7 +65,7 @@ Module Crops
             Dim Ccrop As Double = CropConc(Conc, DepRate, SoilConc(Tier2, Conc, SD, DepRate, HalfLife), UF2, Intercept, Weathering)
             Return AgeGroupRisk(Ccrop * GRAF * L * 10 ^ -6, Rates(IntakePercentile, HighEnd, Mean), Rates(MMIntakePercentile, HighEnd, Mean)(4), EF, CPF)
         Catch ex As Exception
-            Return New Double(3) {}
+            Throw
         End Try
     End Function
 

@@ -1,6 +1,6 @@
 ''' <summary>
 ''' Dairy: Beef.vb's computation (CattleCalc) with the dairy cattle's constants and the dairy
-''' intake rates. Failures come back as zeros.
+''' intake rates. Failures go on to the caller.
 ''' </summary>
 Module Dairy
     'Dairy.vb

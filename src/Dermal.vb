@@ -1,6 +1,6 @@
 ''' <summary>
 ''' Dermal absorption of the soil that the deposition builds up, with the daily load of the
-''' climate. Failures come back as zeros.
+''' climate. Failures go on to the caller.
 ''' </summary>
 Module Dermal
     'Dermal.vb
@@ -38,8 +38,8 @@ Module Dermal
             result.MMCancerDose = r(2)
             result.MMChronicDose = r(3)
         Catch ex As Exception
-            ' Any exception, such as a missing Tier 2 node, gives all zeros.
-            result = New DermalRisk
+            ' Any exception, such as a missing Tier 2 node, goes on to the caller.
+            Throw
         End Try
         Return result
     End Function

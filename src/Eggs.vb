@@ -1,6 +1,6 @@
 ''' <summary>
-''' Every result comes back as a number. Exceptions and NaN become 0 rather than errors, so a failed
-''' run looks the same as zero risk.
+''' Every result comes back as a number. NaN becomes 0; an exception goes on to the caller, so a
+''' failed run is reported as failed.
 ''' </summary>
 Module Eggs
     'Eggs.vb
@@ -12,7 +12,6 @@ Module Eggs
     ' Notes:    Translation of a spreadsheet model, 9/18/07
     Function EggsCalc(ByVal Tier2 As Boolean, ByVal Conc As Double, ByVal waterConc As Double, ByVal CPF As Single, ByVal RecType As String, ByVal CalcType As String, ByVal WorkerEF As Single, ByVal SD As Single, ByVal DepRate As Single, ByVal IntakePercentile As String, ByVal MMIntakePercentile As String, ByVal HalfLife As Single, ByVal GRAF As Single, ByVal SA As Single, ByVal WV As Single, ByVal VC As Single, ByVal FSW As Single, ByVal LFeed As Single, ByVal LSoil As Single, ByVal L As Single, ByVal Tco As Single, ByVal UF2Leafy As Single, ByVal UF2Exposed As Single, ByVal UF2Protected As Single, ByVal UF2Root As Single, ByVal FLeafy As Single, ByVal FExposed As Single, ByVal FProtected As Single, ByVal FRoot As Single) As EggsRisk
         Dim result As EggsRisk
-        Dim dummy As EggsRisk
 
         Dim EF As Integer = 350
         Dim FI3rd As Single
@@ -84,8 +83,7 @@ Module Eggs
                             Dim ListOfInputs As List(Of String) = New List(Of String)(C.Split(","c))
                             ' Entries are in the order 3rd trimester, 0-2, 2-9, 2-16, 16-30,
                             ' 16-70, and each converts implicitly to Single. Fewer than six
-                            ' entries, or a non-numeric one, throws and the function returns all
-                            ' zeros.
+                            ' entries, or a non-numeric one, throws and the run fails.
                             FI3rd = ListOfInputs.Item(0)
                             FI0to2 = ListOfInputs.Item(1)
                             FI2to9 = ListOfInputs.Item(2)
@@ -117,7 +115,7 @@ Module Eggs
                     End Select
                 End If
                 If [Global].xmlTier2(0)("EFOn").InnerText = "Y" Then
-                    ' Non-numeric text throws, so the result is all zeros.
+                    ' Non-numeric text throws, so the run fails.
                     EF = [Global].xmlTier2(0)("EF").InnerText
                 End If
             End If
@@ -231,12 +229,8 @@ Module Eggs
 
             Return result
         Catch ex As Exception
-            ' Any exception, such as a missing Tier 2 node, lands here.
-            dummy.Cancer = 0
-            dummy.ChronicDose = 0
-            dummy.MMCancerDose = 0
-            dummy.MMChronicDose = 0
-            Return dummy
+            ' Any exception, such as a missing Tier 2 node, lands here and goes on to the caller.
+            Throw
         End Try
     End Function
 

@@ -1,6 +1,6 @@
 ''' <summary>
 ''' Fish skips the soil and feed chain: the water concentration times BAF drives the doses directly.
-''' Failures come back as zeros.
+''' Failures go on to the caller.
 ''' </summary>
 Module Fish
     'Fish.vb
@@ -13,7 +13,6 @@ Module Fish
 
     Function FishCalc(ByVal Tier2 As Boolean, ByVal Conc As Double, ByVal CPF As Single, ByVal RecType As String, ByVal CalcType As String, ByVal WorkerEF As Single, ByVal DepRate As Single, ByVal IntakePercentile As String, ByVal MMIntakePercentile As String, ByVal SA As Single, ByVal WV As Single, ByVal VC As Single, ByVal L As Single, ByVal BAF As Single) As FishRisk
         Dim result As FishRisk
-        Dim dummy As FishRisk
 
         Dim EF As Integer = 350
         Dim FI3rd As Single
@@ -69,7 +68,7 @@ Module Fish
                             Dim ListOfInputs As List(Of String) = New List(Of String)(C.Split(","c))
                             ' The six entries are in the same order as for eggs: 3rd trimester,
                             ' 0-2, 2-9, 2-16, 16-30, 16-70. A short or non-numeric list throws and
-                            ' returns zeros.
+                            ' the run fails.
                             FI3rd = ListOfInputs.Item(0)
                             FI0to2 = ListOfInputs.Item(1)
                             FI2to9 = ListOfInputs.Item(2)
@@ -171,12 +170,8 @@ Module Fish
 
             Return result
         Catch ex As Exception
-            ' Any exception gives all zeros.
-            dummy.Cancer = 0
-            dummy.ChronicDose = 0
-            dummy.MMCancerDose = 0
-            dummy.MMChronicDose = 0
-            Return dummy
+            ' Any exception goes on to the caller.
+            Throw
         End Try
     End Function
 

@@ -2,7 +2,7 @@ Imports System.Xml
 
 ''' <summary>
 ''' These shared fields are read by the calculations. xmlTier2 must be loaded before any Tier 2 run,
-''' or the lookups throw and the result is all zeros.
+''' or the lookups throw and the run fails.
 ''' </summary>
 Public Class [Global]
     Public Shared Tier2WWC As String = ""

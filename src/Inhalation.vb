@@ -1,7 +1,7 @@
 Module Inhalation
     ''' <summary>
-    ''' Returns the summed age-group cancer dose plus two multimetal doses. All three are zero if
-    ''' anything in the calculation throws.
+    ''' Returns the summed age-group cancer dose plus two multimetal doses. An exception in the
+    ''' calculation goes on to the caller.
     ''' </summary>
     Function InhalationCalc(ByVal Tier2 As Boolean, ByVal Conc As Double, ByVal AdjFactor As Single, ByVal CPF As Single, ByVal RecType As String, ByVal CalcType As String, ByVal WorkerEF As Single, ByVal DBRType As String, ByVal IntakePercentile As String, ByVal MMIntakePercentile As String, ByVal FAH0to16Flag As Boolean, ByVal FAH16to70Flag As Boolean) As InhRisk
         Dim InhDose As InhRisk
@@ -38,10 +38,10 @@ Module Inhalation
             'Exposure Frequency Calc                        'Worker exposure frequency can be modified for use in non-occupational settings (25% reduction)
             'EF: 250 is a standard value for occupational exposure, 350 days for residential
             If RecType = "Worker" Then EF = 250 Else AdjFactor = 1 'Concentration Adjustment can only be used for worker receptor
-            ' This override runs for every receptor, so it also replaces the AdjFactor of 1 forced
-            ' above for non-workers. Val gives 0 for text that doesn't start with a number, which
-            ' zeroes every non-multimetal dose.
-            If xmlPathways(0)("Inhalation")("UseAdj").InnerText = "Y" Then
+            ' The override is for workers only, so other receptors keep the AdjFactor of 1 and
+            ' their EF. Val gives 0 for text that doesn't start with a number, which zeroes every
+            ' non-multimetal dose.
+            If RecType = "Worker" AndAlso xmlPathways(0)("Inhalation")("UseAdj").InnerText = "Y" Then
                 AdjFactor = Val(xmlPathways(0)("Inhalation")("GLCAdjustmentFactor").InnerText)
                 ' EF is an Integer, so a fractional WorkerEF is rounded to whole days, with halves
                 ' going to the even number (187.5 becomes 188).
@@ -223,10 +223,10 @@ Module Inhalation
                             Dim SS As String = xmlTier2(0)("Inhalation")("HighEnd").InnerText
                             ' The list must hold six comma-separated values in age-group order.
                             ' Fewer entries throw on indexing, and empty text splits into a single
-                            ' entry, so the catch returns zero.
+                            ' entry, so the run fails.
                             Dim words As New List(Of String)(SS.Split(","c))
                             ' Each string is converted to Single implicitly. Non-numeric text
-                            ' throws, and the catch block then zeroes the whole result.
+                            ' throws, and the catch block passes it on.
                             Child3rdTrimIR = words(0)
                             Child0to2IR = words(1)
                             Child2to9IR = words(2)
@@ -315,12 +315,9 @@ Module Inhalation
 
         Catch ex As Exception
             ' Any exception lands here, including a missing settings node, a short Tier2 list or
-            ' text that won't convert. The caller then gets three zeros, which look the same as a
-            ' real zero dose.
-            InhDose.Cancer = 0                      'Zero out Inhalation Dose if calc fails
-            InhDose.MMCancerDose = 0
-            InhDose.MMChronicDose = 0
-            InhalationCalc = InhDose
+            ' text that won't convert. It goes on to the caller, so the run fails instead of
+            ' reporting zero doses that look the same as a real zero dose.
+            Throw
         End Try
     End Function
 

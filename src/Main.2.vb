@@ -38,8 +38,8 @@ Partial Module Main
     ''' Reads the scenario file named by Filename into the module's globals, loads the GLC,
     ''' pollutant and pathway tables, writes the settings to sboutlog, and then runs the
     ''' calculations chosen by Scenario and AMode. A failed table read logs "Error Reading Input
-    ''' File" and returns without calculating. A missing XML element or an unconvertible number
-    ''' throws to the caller.
+    ''' File", sets Err1 and returns without calculating. A missing XML element or an
+    ''' unconvertible number throws to the caller.
     ''' </summary>
     Public Sub LoadInputFile(Filename As String)
         'Initialize Variables
@@ -158,6 +158,7 @@ Partial Module Main
                 Console.WriteLine("Reading GLC/Receptor List Failed")
                 outlog = "Error Reading Input File"
                 sboutlog.AppendLine(outlog)
+                Err1 = True
                 Exit Sub
             End Try
         End If
@@ -200,6 +201,7 @@ Partial Module Main
             Console.WriteLine("Reading Pollutant List Failed")
             outlog = "Error Reading Input File"
             sboutlog.AppendLine(outlog)
+            Err1 = True
             Exit Sub
         End Try
         outlog = "Pollutants loaded successfully"
@@ -238,6 +240,7 @@ Partial Module Main
                     Console.WriteLine("Reading Pathway Receptor List Failed")
                     outlog = "Error Reading Input File"
                     sboutlog.AppendLine(outlog)
+                    Err1 = True
                     Exit Sub
                 End Try
                 outlog = "Pathway receptors loaded successfully"

@@ -673,13 +673,13 @@ Partial Module Main
             End While
 
         Finally
-            ' The parser is disposed even when a record throws.
+            ' The parser is disposed and the output file closed even when a record throws.
             If oReader IsNot Nothing Then
                 oReader.Dispose()
             End If
+            SWTargetFile.Close()
         End Try
 
-        SWTargetFile.Close()
         sboutlog.AppendLine("Acute risk saved to: " + OutputPath + "\" + Title + "NCAcuteRisk.csv")
         Console.WriteLine("Writing acute results to file")
 

@@ -551,11 +551,10 @@ Partial Module Main
                     If CalcMethod = "Derived" Then
                         ' SortedList keeps its keys in ascending order, so the entry at the last
                         ' index is the pathway with the largest dose, and the one before it is the
-                        ' second largest. Doses are the keys and pathway names are the values. Two
-                        ' pathways with exactly the same non-zero dose make Add throw
-                        ' ArgumentException for a duplicate key.
-                        Dim pathwayList As New SortedList()
-                        Dim pathwayListTemp As New SortedList()
+                        ' second largest. Doses are the keys and pathway names are the values.
+                        ' RankOrder keeps two pathways with exactly the same non-zero dose.
+                        Dim pathwayList As New SortedList(RankOrder)
+                        Dim pathwayListTemp As New SortedList(RankOrder)
                         Dim firstDriver As String = ""
                         Dim secDriver As String = ""
 

@@ -1040,10 +1040,9 @@ Partial Module Main
                 'Provide breakdown for derived contribution by pathways.
                 If CalcMethod = "Derived" Then
                     ' New lists for every Derived record. Reusing them would keep earlier records'
-                    ' doses as keys, mixing the rankings and raising ArgumentException when a dose
-                    ' repeats.
-                    sort = New SortedList()
-                    sort2 = New SortedList()
+                    ' doses as keys, mixing the rankings.
+                    sort = New SortedList(RankOrder)
+                    sort2 = New SortedList(RankOrder)
 
                     ' The names are cleared for every Derived record. Otherwise a pathway ranked
                     ' in an earlier record would carry over when this record ranks fewer pathways.
@@ -1064,8 +1063,8 @@ Partial Module Main
                         If SoilMeanDose <> 0 Then
                             ' The same SortedList rules as the high-end ranking apply here:
                             ' ascending by dose, zero doses skipped, and two equal nonzero mean
-                            ' doses make Add throw ArgumentException. Mother's milk and inhalation
-                            ' are not ranked in this list.
+                            ' doses both ranked. Mother's milk and inhalation are not ranked in
+                            ' this list.
                             sort2.Add(SoilMeanDose, "SOIL")
                         End If
 
@@ -1332,13 +1331,11 @@ Partial Module Main
                     'Rank pathways by high end dose
                     If SoilHEDose <> 0 Then
                         ' SortedList uses each dose value as its key, kept in ascending order, and
-                        ' stores the pathway name as the value. Add throws ArgumentException when
-                        ' the key is already present. So two pathways with exactly equal nonzero
-                        ' high-end doses in one record stop the whole run here. Zero doses are
-                        ' left out, which keeps disabled or empty pathways from colliding on key 0
-                        ' and from ever being named a driver. MMILK is ranked by whatever
-                        ' MMilkHEDose holds now, which is the recomputed value when the mean-dose
-                        ' ranking above ran.
+                        ' stores the pathway name as the value. RankOrder keeps two pathways with
+                        ' exactly equal nonzero high-end doses in one record. Zero doses are
+                        ' left out, which keeps disabled or empty pathways from ever being named
+                        ' a driver. MMILK is ranked by whatever MMilkHEDose holds now, which is
+                        ' the recomputed value when the mean-dose ranking above ran.
                         sort.Add(SoilHEDose, "SOIL")
                     End If
 

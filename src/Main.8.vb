@@ -8,7 +8,7 @@ Partial Module Main
     ''' <summary>
     ''' Writes the per-pollutant cancer risk CSV for every receptor, then a per-receptor total CSV,
     ''' and appends per-source totals when SrcName is not "All". Any exception inside the Try ends
-    ''' the run with one log line and sets Err1.
+    ''' the run with one log line, closes the output files and sets Err1.
     ''' </summary>
     Sub CancerCalculateRiskAERMOD()
 
@@ -55,7 +55,7 @@ Partial Module Main
         Dim FOut As String
 
         Dim KwStream As IO.StreamWriter
-        Dim KwStream2 As IO.StreamWriter
+        Dim KwStream2 As IO.StreamWriter = Nothing
 
         Dim u As Integer
         Dim i As Integer
@@ -197,7 +197,7 @@ Partial Module Main
 
                         ' RMP combined with Derived falls back to LongTerm24HR, and an
                         ' unrecognised DBRType1 also becomes LongTerm24HR. This mapped value is
-                        ' passed only to the first-pass inhalation call that uses valconcConc.
+                        ' passed only to the inhalation calls that use valconcConc.
                         If DBRType1 = "RMP" And CalcMethod = "Derived" Then
                             tempvarDBRType1 = "LongTerm24HR"
                         ElseIf DBRType1 = "RMP" And CalcMethod = "HighEnd" Then
@@ -357,8 +357,8 @@ Partial Module Main
                         ' pass, and every enabled pathway is then recalculated with a percentile
                         ' chosen per pathway.
                         If CalcMethod = "Derived" Then
-                            Dim sList As SortedList = New SortedList
-                            Dim sListMM As SortedList = New SortedList
+                            Dim sList As SortedList = New SortedList(RankOrder)
+                            Dim sListMM As SortedList = New SortedList(RankOrder)
                             Dim firstdriverMM As String = ""
                             Dim seconddriverMM As String = ""
                             Dim firstdriverNOMM As String = ""
@@ -367,10 +367,9 @@ Partial Module Main
                             Dim listsizeMM As Integer
                             'array of driver (second highest and highest) based on risk for adjusting dermal and oral route percentiles if breast milk used and HHRA option = RMP or LTPlusSen8HR (Occupational cancer or resid cancer)
                             If FlagMMother = True And MMILKRisk <> 0 Then
-                                ' SortedList is keyed by dose value. Two pathways with exactly the
-                                ' same nonzero dose make Add throw, which ends the whole run
-                                ' through the Catch. Zero doses are skipped so that they cannot
-                                ' collide or be ranked.
+                                ' SortedList is keyed by dose value; RankOrder keeps two pathways
+                                ' with exactly the same nonzero dose. Zero doses are skipped so
+                                ' that they cannot be ranked.
                                 If MMInhDose <> 0 Then
                                     sListMM.Add(MMInhDose, "INHALATION")
                                 End If
@@ -460,7 +459,7 @@ Partial Module Main
                                     Dim MIInhRisk As InhRisk
 
                                     If POSTFILECAN = True Then
-                                        MIInhRisk = InhalationCalc(FlagTier2, valconcConc, GLCAdjFactor, Val(rectArrayPol(i + 2, 3)), RecType, CalcMethod, WorkerEF, DBRType1, IntakePercentile, MMIntake.Inh, FlagFAH3rdTrito16, FlagFAH16to70)
+                                        MIInhRisk = InhalationCalc(FlagTier2, valconcConc, GLCAdjFactor, Val(rectArrayPol(i + 2, 3)), RecType, CalcMethod, WorkerEF, tempvarDBRType1, IntakePercentile, MMIntake.Inh, FlagFAH3rdTrito16, FlagFAH16to70)
                                     Else
                                         MIInhRisk = InhalationCalc(FlagTier2, valconcCan, GLCAdjFactor, Val(rectArrayPol(i + 2, 3)), RecType, CalcMethod, WorkerEF, DBRType1, IntakePercentile, MMIntake.Inh, FlagFAH3rdTrito16, FlagFAH16to70)
                                     End If
@@ -586,7 +585,7 @@ Partial Module Main
 
                             If InhRisk <> 0 Then sList.Add(InhRisk, "INHALATION")
                             ' These Add calls follow the same rule as the dose list: equal nonzero
-                            ' risks from two pathways throw, and zero risks are left out.
+                            ' risks from two pathways are both ranked, and zero risks are left out.
                             If SoilRisk <> 0 Then sList.Add(SoilRisk, "SOIL")
                             If DermalRisk <> 0 Then sList.Add(DermalRisk, "DERMAL")
                             ' MMILK can be a risk driver here, although it never appears in the
@@ -657,16 +656,16 @@ Partial Module Main
                                 Dim InIInhRisk As InhRisk
 
                                 If POSTFILECAN = True Then
-                                    InIInhRisk = InhalationCalc(FlagTier2, valconcConc, GLCAdjFactor, Val(rectArrayPol(i + 2, 3)), RecType, CalcMethod, WorkerEF, DBRType1, DIntake.Inh, MMIntake.Inh, FlagFAH3rdTrito16, FlagFAH16to70)
+                                    InIInhRisk = InhalationCalc(FlagTier2, valconcConc, GLCAdjFactor, Val(rectArrayPol(i + 2, 3)), RecType, CalcMethod, WorkerEF, tempvarDBRType1, DIntake.Inh, MMIntake.Inh, FlagFAH3rdTrito16, FlagFAH16to70)
                                 Else
                                     InIInhRisk = InhalationCalc(FlagTier2, valconcCan, GLCAdjFactor, Val(rectArrayPol(i + 2, 3)), RecType, CalcMethod, WorkerEF, DBRType1, DIntake.Inh, MMIntake.Inh, FlagFAH3rdTrito16, FlagFAH16to70)
                                 End If
 
                                 Dim IInhRisk As InhRisk
 
-                                ' This call always uses valconcCan. It sets InhRisk and the MMDose
-                                ' used by breast milk below.
-                                IInhRisk = InhalationCalc(FlagTier2, valconcCan, GLCAdjFactor, Val(rectArrayPol(i + 2, 3)), RecType, CalcMethod, WorkerEF, DBRType1, DIntake.Inh, MMIntake.Inh, FlagFAH3rdTrito16, FlagFAH16to70)
+                                ' The result above, from the second file when POSTFILECAN is set,
+                                ' sets InhRisk and the MMDose used by breast milk below.
+                                IInhRisk = InIInhRisk
                                 InhRisk = IInhRisk.Cancer
 
                                 MMInhDose = IInhRisk.MMCancerDose
@@ -968,9 +967,11 @@ Partial Module Main
             End If
 
         Catch ex As Exception
-            ' Parse errors, index errors, duplicate SortedList keys and file errors all end up
-            ' here with this same message.
+            ' Parse errors, index errors and file errors all end up here with this same message.
+            ' The files are closed so that the rows written so far reach the disk.
             sboutlog.AppendLine("Error reading cancer plotfile.  Check to make sure the selected file is a plotfile or one is specified.")
+            KwStream.Close()
+            KwStream2?.Close()
             Err1 = True
         End Try
 

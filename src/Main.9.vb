@@ -68,8 +68,8 @@ Partial Module Main
                 End Select
                 Dim En_Age_G As String
                 ' Only RMP with HighEnd keeps RMP. RMP with Derived or Mean falls to LongTerm24HR,
-                ' as does any unlisted DBRType1. Only the first pass uses En_Age_G; the derived
-                ' passes pass DBRType1 as given.
+                ' as does any unlisted DBRType1. Every inhalation pass uses En_Age_G, so the
+                ' derived ranking and the reported risk come from the same rates.
                 If DBRType1 = "RMP" And CalcMethod = "Derived" Then
                     En_Age_G = "LongTerm24HR"
                 ElseIf DBRType1 = "RMP" And CalcMethod = "HighEnd" Then
@@ -228,11 +228,10 @@ Partial Module Main
                 If CalcMethod = "Derived" Then
                     ' Both lists are keyed by the value and hold the pathway name. SortedList
                     ' keeps its keys in ascending order, so the last index is the largest pathway
-                    ' and the one before it is the second largest. Keys must be distinct: Add
-                    ' throws ArgumentException if two pathways give exactly the same nonzero
-                    ' value. Zero values are never added.
-                    Dim DriverRiskList As New System.Collections.SortedList()
-                    Dim RankRiskList As New System.Collections.SortedList()
+                    ' and the one before it is the second largest. RankOrder keeps two pathways
+                    ' that give exactly the same nonzero value. Zero values are never added.
+                    Dim DriverRiskList As New System.Collections.SortedList(RankOrder)
+                    Dim RankRiskList As New System.Collections.SortedList(RankOrder)
                     Dim Driver1, Driver2, firstDriver, secondDriver As String
                     firstDriver = ""
                     secondDriver = ""
@@ -299,7 +298,7 @@ Partial Module Main
                         ' here; the pathway's own Cancer result is discarded.
                         If FlagInh = True Then
 
-                            Dim Inhalation_Risk_Comp As InhRisk = InhalationCalc(FlagTier2, Inh_Air_Pol, GLCAdjFactor, Val(rectArrayPol(j + 2, 3)), RecType, CalcMethod, WorkerEF, DBRType1, IntakePercentile, MMDriver.Inh, FlagFAH3rdTrito16, FlagFAH16to70)
+                            Dim Inhalation_Risk_Comp As InhRisk = InhalationCalc(FlagTier2, Inh_Air_Pol, GLCAdjFactor, Val(rectArrayPol(j + 2, 3)), RecType, CalcMethod, WorkerEF, En_Age_G, IntakePercentile, MMDriver.Inh, FlagFAH3rdTrito16, FlagFAH16to70)
                             MMCancerInh = Inhalation_Risk_Comp.MMCancerDose
                         End If
 
@@ -424,7 +423,7 @@ Partial Module Main
                     '***Inhalation
                     If FlagInh = True Then
 
-                        Dim Inhalation_Risk_Comp As InhRisk = InhalationCalc(FlagTier2, Inh_Air_Pol, GLCAdjFactor, Val(rectArrayPol(j + 2, 3)), RecType, CalcMethod, WorkerEF, DBRType1, Driver.Inh, MMDriver.Inh, FlagFAH3rdTrito16, FlagFAH16to70)
+                        Dim Inhalation_Risk_Comp As InhRisk = InhalationCalc(FlagTier2, Inh_Air_Pol, GLCAdjFactor, Val(rectArrayPol(j + 2, 3)), RecType, CalcMethod, WorkerEF, En_Age_G, Driver.Inh, MMDriver.Inh, FlagFAH3rdTrito16, FlagFAH16to70)
 
                         CancerInhalationRisk = Inhalation_Risk_Comp.Cancer
 

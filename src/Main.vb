@@ -3,8 +3,8 @@ Imports System.IO
 Partial Module Main
 #Region "Convert External Data - Input Files to Arrays"
     ''' <summary>
-    ''' Every run goes through GetCommandLineParam, whose catch stops errors from escaping Main, so
-    ''' the only failure signals are the console text and the log file.
+    ''' Every run goes through GetCommandLineParam, whose catch stops errors from escaping Main; a
+    ''' failed run shows in the console text, the log file and an exit code of 1.
     ''' </summary>
     Public Sub Main()
         GetCommandLineParam()
@@ -46,8 +46,7 @@ Partial Module Main
         args = System.Environment.GetCommandLineArgs()
         Try
             ' UBound equal to 1 means exactly one argument after the executable. With no argument
-            ' or with several, nothing is loaded, but the log is still written and can report
-            ' success.
+            ' or with several, nothing is loaded, and the log is written without success.
             If UBound(args) = 1 Then
                 Dim InputFile As String = args(1)
                 ' This keeps the label with a leading space, ready to add to a log line.
@@ -56,11 +55,14 @@ Partial Module Main
                 LoadInputFile(InputFile)
             Else
                 Console.WriteLine("No file found")
+                Err1 = True
             End If
             'If HRACalc has completed, write log
             If Err1 = False Then
                 outlog = "HRA ran successfully"
                 sboutlog.AppendLine(outlog)
+            Else
+                Environment.ExitCode = 1
             End If
             ' OutputPath and Title are not set here. If they are still Nothing, VB's & treats them
             ' as empty strings, and the path becomes "\Output.txt".
@@ -74,11 +76,19 @@ Partial Module Main
             Console.WriteLine("Error Reading Input File")
             outlog = "Error Reading Input File"
             sboutlog.AppendLine(outlog)
+            sboutlog.AppendLine(ex.Message)
+            Environment.ExitCode = 1
             ' This writes to the same path as the try block, so the failure log replaces an
-            ' earlier log with that title.
-            Using sw As New StreamWriter(OutputPath & "\" & Title & "Output.txt")
-                sw.Write(sboutlog.ToString)
-            End Using
+            ' earlier log with that title. When the log itself can't be written, for example to a
+            ' missing output folder, the console gets the reasons instead.
+            Try
+                Using sw As New StreamWriter(OutputPath & "\" & Title & "Output.txt")
+                    sw.Write(sboutlog.ToString)
+                End Using
+            Catch logError As Exception
+                Console.WriteLine(ex.Message)
+                Console.WriteLine(logError.Message)
+            End Try
             Exit Sub
         End Try
     End Sub
@@ -200,6 +210,13 @@ Partial Module Main
     Private Function Overlap(a As Single, e As Single, low As Single, high As Single) As Single
         Return Math.Max(0, Math.Min(e, high) - Math.Max(a, low))
     End Function
+
+    ''' <summary>
+    ''' Key order of the Derived ranking lists: ascending, with a key equal to one already in the
+    ''' list placed next to it, so two pathways with the same dose or risk are both ranked instead
+    ''' of making Add throw.
+    ''' </summary>
+    Private ReadOnly RankOrder As IComparer = Comparer(Of Object).Create(Function(x, y) If(Comparer.Default.Compare(x, y) = 0, 1, Comparer.Default.Compare(x, y)))
 
     ''' <summary>
     ''' Counts the receptor records, the lines not starting with "*", in the first pollutant's plot

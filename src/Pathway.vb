@@ -117,7 +117,7 @@ Module Pathway
     ''' computes those of eggs: Cancer, ChronicDose, MMCancerDose and MMChronicDose. Animal names
     ''' the Tier 2 list of intake rates; Da_j, Da_sv and UCF2 are the animal's daily air, water and
     ''' feed intake, VF_dp the soil share of its diet. Any exception, such as a missing Tier 2
-    ''' node, gives all zeros.
+    ''' node, goes on to the caller.
     ''' </summary>
     Function FarmAnimalCalc(ByVal Tier2 As Boolean, ByVal Conc As Double, ByVal waterConc As Double, ByVal CPF As Single, ByVal RecType As String, ByVal WorkerEF As Single, ByVal SD As Single, ByVal DepRate As Single, ByVal IntakePercentile As String, ByVal MMIntakePercentile As String, ByVal HalfLife As Single, ByVal GRAF As Single, ByVal SA As Single, ByVal WV As Single, ByVal VC As Single, ByVal FSW As Single, ByVal LFeed As Single, ByVal LSoil As Single, ByVal L As Single, ByVal Tco As Single, ByVal UF2Leafy As Single, ByVal UF2Exposed As Single, ByVal UF2Protected As Single, ByVal UF2Root As Single, ByVal FLeafy As Single, ByVal FExposed As Single, ByVal FProtected As Single, ByVal FRoot As Single,
                             ByVal Animal As String, ByVal Da_j As Single, ByVal Da_sv As Single, ByVal UCF2 As Single, ByVal VF_dp As Single, ByVal HighEnd As Single(), ByVal Mean As Single()) As Double()
@@ -147,7 +147,7 @@ Module Pathway
                 If [Global].xmlTier2(0)("PCEIROn").InnerText = "Y" Then
                     ' Entries are in the order 3rd trimester, 0-2, 2-9, 2-16, 16-30, 16-70, and
                     ' each converts to Single. Fewer than six entries, or a non-numeric one,
-                    ' throws and the function returns all zeros.
+                    ' throws and the run fails.
                     If IntakePercentile = "HighEnd" Or IntakePercentile = "Mean" Then
                         FI = Array.ConvertAll([Global].xmlTier2(0)(Animal)(IntakePercentile).InnerText.Split(","c), Function(x) CSng(x))
                     End If
@@ -178,7 +178,7 @@ Module Pathway
 
             Return AgeGroupRisk(BVf * GRAF * L * 10 ^ -6, FI, FIMM, EF, CPF)
         Catch ex As Exception
-            Return New Double(3) {}
+            Throw
         End Try
     End Function
 End Module

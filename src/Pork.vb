@@ -1,6 +1,6 @@
 ''' <summary>
 ''' Pork: FarmAnimalCalc of Pathway.vb, the computation taken from Eggs.vb's, with the pig's
-''' constants and the pork intake rates. Failures come back as zeros.
+''' constants and the pork intake rates. Failures go on to the caller.
 ''' </summary>
 Module Pork
     'Pork.vb

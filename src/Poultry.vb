@@ -1,6 +1,6 @@
 ''' <summary>
 ''' Poultry: FarmAnimalCalc of Pathway.vb, the computation taken from Eggs.vb's, with Eggs.vb's
-''' chicken constants and the poultry intake rates. Failures come back as zeros.
+''' chicken constants and the poultry intake rates. Failures go on to the caller.
 ''' </summary>
 Module Poultry
     'Poultry.vb

@@ -1,6 +1,6 @@
 ''' <summary>
 ''' Soil ingestion: the deposited air concentration builds up in the soil mixing layer, and each age
-''' group ingests that soil. Failures come back as zeros.
+''' group ingests that soil. Failures go on to the caller.
 ''' </summary>
 Module Soil
     'Soil.vb
@@ -27,8 +27,8 @@ Module Soil
             result.MMCancerDose = r(2)
             result.MMChronicDose = r(3)
         Catch ex As Exception
-            ' Any exception, such as a missing Tier 2 node, gives all zeros.
-            result = New SoilRisk
+            ' Any exception, such as a missing Tier 2 node, goes on to the caller.
+            Throw
         End Try
         Return result
     End Function

@@ -1,6 +1,6 @@
 ''' <summary>
 ''' Drinking water: the deposition into a water body of the given size and turnover, as Fish.vb's
-''' water concentration without BAF. Failures come back as zeros.
+''' water concentration without BAF. Failures go on to the caller.
 ''' </summary>
 Module Water
     'Water.vb
@@ -27,8 +27,8 @@ Module Water
             result.MMCancerDose = r(2)
             result.MMChronicDose = r(3)
         Catch ex As Exception
-            ' Any exception, such as a missing Tier 2 node, gives all zeros.
-            result = New WaterRisk
+            ' Any exception, such as a missing Tier 2 node, goes on to the caller.
+            Throw
         End Try
         Return result
     End Function

@@ -102,6 +102,44 @@ Public Class MainTests
         Scenario.Near(5.5, Double.Parse(bySource(3)("CNS"), Globalization.CultureInfo.InvariantCulture))
     End Sub
 
+    <Fact>
+    Public Sub TheGLCAdjustmentIsForWorkersOnly()
+        For Each receptor In {("Resident", 1.0), ("Worker", 2 * 250 / 350)}
+            Dim s As Scenario = TwoPollutants("Cancer", False)
+            s.SetValue("RiskScenario/ReceptorType", receptor.Item1)
+            s.SetValue("Pathways/Inhalation/UseAdj", "Y")
+            s.SetValue("Pathways/Inhalation/GLCAdjustmentFactor", "2")
+            s.Run()
+            Scenario.Near(0.05 * CancerPerUnit * receptor.Item2, s.Value("TCancerRisk.csv", 0, "INH_RISK"))
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' Derived with RMP rates ranks and reports inhalation with the long-term rates; in AERMOD mode
+    ''' the reported risk comes from the worker cancer plot file (here the hourly one) when it is on.
+    ''' </summary>
+    <Theory>
+    <InlineData(True, 1.0)>
+    <InlineData(False, 0.05)>
+    Public Sub DerivedInhalationUsesTheLongTermRatesAndTheWorkerCancerFile(Aermod As Boolean, Risk As Double)
+        Dim s As Scenario = TwoPollutants("Cancer", Aermod)
+        s.SetValue("RiskScenario/IntakeRatePercentile", "Derived")
+        s.SetValue("Pathways/Inhalation/DBRType", "RMP")
+        s.SetValue("Pathways/Inhalation/USEPOSTFILECAN", "Y")
+        s.GlcColumns = "period{0}.txt,hourly{0}.txt,period{0}.txt,hourly{0}.txt,P{0}"
+        s.Run()
+        Scenario.Near(Risk * CancerPerUnit, s.Value("TCancerRisk.csv", 0, "INH_RISK"))
+    End Sub
+
+    <Fact>
+    Public Sub AnOutputFolderThatIsMissingIsReportedOnTheConsole()
+        Dim s As Scenario = TwoPollutants("Cancer", True)
+        s.SetValue("Output", "absent-folder")
+        Dim printed As String = s.Run()
+        Assert.Contains("Error Reading Input File", printed)
+        Assert.Contains("absent-folder", printed)
+    End Sub
+
     <Theory>
     <InlineData(-0.25, 30, 0.25, 2, 0, 14, 14, 0)>
     <InlineData(-0.25, 70, 0.25, 2, 0, 14, 0, 54)>

@@ -72,6 +72,15 @@ Public Class PathwayTests
         Return s
     End Function
 
+    ''' <summary>Tier 2 on, with every one of its switches off.</summary>
+    Private Shared Function Tier2(s As Scenario) As Scenario
+        s.SetValue("RiskScenario/Tier2On", "Y")
+        For Each switch As String In {"EFOn", "Soil/TfOn", "Inhalation/IROn", "Inhalation/FAHOn", "PCEIROn", "Fish/TfOn"}
+            s.SetValue("Tier2/" & switch, "N")
+        Next
+        Return s
+    End Function
+
     ''' <summary>Asserts the cancer risk and chronic dose of receptor 1 for a dose factor Cm and its rates.</summary>
     Private Shared Sub Check(s As Scenario, Name As String, Cm As Double, FI As Double())
         Scenario.Near(Cm * Cancer(FI), s.Value("TCancerRisk.csv", 0, Name & "_RISK"))
@@ -140,6 +149,54 @@ Public Class PathwayTests
         Assert.Equal({"INHALATION", "SOIL", "WATER"}, {row("1ST_DRIVER"), row("2ND_DRIVER"), row("3RD_DRIVER")})
         Scenario.Near(Soil(1, 0.01) * 0.000000001 * Chronic({1.4, 40, 20, 10, 1.4, 1.4}), s.Value("TNCChronicRisk.csv", 0, "SOIL_DOSE"))
         Scenario.Near(Soil(1, 0.01) * 0.74 * 0.03 * 0.000000001 * Chronic({3.2, 9, 8, 6.5, 3.2, 3.2}), s.Value("TNCChronicRisk.csv", 0, "DERMAL_DOSE"))
+    End Sub
+
+    ''' <summary>
+    ''' Chicken and eggs of hens alike, with Tier 2 rates of 1 and 365 days, give equal doses and
+    ''' risks: Derived ranks both, for the mother's milk and for the drivers.
+    ''' </summary>
+    <Theory>
+    <InlineData(True)>
+    <InlineData(False)>
+    Public Sub DerivedRanksTwoPathwaysWithEqualDoses(Aermod As Boolean)
+        Dim s As Scenario = Tier2(Build("Chicken", "Egg", "MothersMilk"))
+        s.SetValue("AERMODMode", If(Aermod, "Y", "N"))
+        s.SetValue("RiskScenario/IntakeRatePercentile", "Derived")
+        s.SetValue("Tier2/EFOn", "Y")
+        s.SetValue("Tier2/EF", "365")
+        s.SetValue("Tier2/PCEIROn", "Y")
+        For Each list As String In {"Chicken/HighEnd", "Chicken/Mean", "Egg/HighEnd", "Egg/Mean"}
+            s.SetValue("Tier2/" & list, "1,1,1,1,1,1")
+        Next
+        s.Pollutants(0)(71) = s.Pollutants(0)(70)
+        ' Less milk, so that chicken and eggs come first.
+        s.Pollutants(0)(94) = "0.005"
+        s.Pollutants(0)(95) = "0.005"
+        s.Run()
+        Assert.Contains("HRA ran successfully", File.ReadAllText(Path.Combine(s.Folder, "out", "TOutput.txt")))
+        ' The chronic file names inhalation first, then the two largest doses.
+        For Each result In {("TCancerRisk.csv", "_RISK", "1ST_DRIVER", "2ND_DRIVER"), ("TNCChronicRisk.csv", "_DOSE", "2ND_DRIVER", "3RD_DRIVER")}
+            Dim row = s.Rows(result.Item1)(0)
+            Assert.NotEqual(0, s.Value(result.Item1, 0, "EGG" & result.Item2))
+            Assert.NotEqual(0, s.Value(result.Item1, 0, "MMILK" & result.Item2))
+            Assert.Equal(row("EGG" & result.Item2), row("CHICKEN" & result.Item2))
+            Assert.Equal({"CHICKEN", "EGG"}, {row(result.Item3), row(result.Item4)}.OrderBy(Function(d) d))
+        Next
+    End Sub
+
+    ''' <summary>A Tier 2 list of intake rates with fewer than six values fails the run instead of giving zeros.</summary>
+    <Theory>
+    <InlineData("Egg", "PCEIROn", "Egg/HighEnd")>
+    <InlineData("Fish", "Fish/TfOn", "Fish/HighEnd")>
+    <InlineData("Inhalation", "Inhalation/IROn", "Inhalation/HighEnd")>
+    Public Sub AShortTier2ListFailsTheRun(Pathway As String, Switch As String, List As String)
+        Dim s As Scenario = Tier2(Build(Pathway))
+        s.SetValue("Tier2/" & Switch, "Y")
+        For Each values As String In {"1,1,1,1,1,1", "1,1"}
+            s.SetValue("Tier2/" & List, values)
+            s.Run()
+            Assert.Equal(values.Length = 11, File.ReadAllText(Path.Combine(s.Folder, "out", "TOutput.txt")).Contains("HRA ran successfully"))
+        Next
     End Sub
 
     <Fact>

@@ -13,6 +13,8 @@ Public Class Scenario
     Public ReadOnly Hourly As New List(Of Double())
     ''' <summary>Per pollutant: water, fish and pasture concentrations of the pathway receptor file.</summary>
     Public ReadOnly PathwayConc As New List(Of Double())
+    ''' <summary>The GLC list row of pollutant {0} in AERMOD mode: the five plot-file columns.</summary>
+    Public GlcColumns As String = "period{0}.txt,hourly{0}.txt,period{0}.txt,period{0}.txt,P{0}"
 
     ''' <summary>Only inhalation on, HighEnd rates, residents from the third trimester for 30 years.</summary>
     Public Sub New(Scenario As String)
@@ -29,9 +31,11 @@ Public Class Scenario
         SetValue("Title", "T")
     End Sub
 
+    ''' <summary>Sets an element of the scenario XML, adding it where it is missing.</summary>
     Public Sub SetValue(ElementPath As String, Value As String)
         Dim e As XElement = Xml.Root
         For Each name As String In ElementPath.Split("/"c)
+            If e.Element(name) Is Nothing Then e.Add(New XElement(name))
             e = e.Element(name)
         Next
         e.Value = Value
@@ -70,7 +74,7 @@ Public Class Scenario
             If Xml.Root.Element("AERMODMode").Value = "Y" Then
                 WritePlot("period" & j & ".txt", Period(j))
                 WritePlot("hourly" & j & ".txt", Hourly(j))
-                glc.Add(String.Format("period{0}.txt,hourly{0}.txt,period{0}.txt,period{0}.txt,P{0}", j))
+                glc.Add(String.Format(GlcColumns, j))
             Else
                 ' INDEX,GRP1,GRP2,POLID,POLABBREV,CONC,ACUTE CONC,PASTURE,FISH,WATER
                 glc.Add(String.Join(",", j + 1, "G1", "G2", Pollutants(j)(0), Pollutants(j)(1), Period(j)(0), Hourly(j)(0), PathwayConc(j)(2), PathwayConc(j)(1), PathwayConc(j)(0)))
