@@ -216,7 +216,7 @@ Partial Module Main
     ''' list placed next to it, so two pathways with the same dose or risk are both ranked instead
     ''' of making Add throw.
     ''' </summary>
-    Private ReadOnly RankOrder As IComparer = Comparer(Of Object).Create(Function(x, y) If(Comparer.Default.Compare(x, y) = 0, 1, Comparer.Default.Compare(x, y)))
+    Private ReadOnly RankOrder As IComparer = Comparer(Of Object).Create(Function(x, y) If(Comparer.Default.Compare(x, y) < 0, -1, 1))
 
     ''' <summary>
     ''' Counts the receptor records, the lines not starting with "*", in the first pollutant's plot

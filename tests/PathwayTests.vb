@@ -195,7 +195,7 @@ Public Class PathwayTests
         For Each values As String In {"1,1,1,1,1,1", "1,1"}
             s.SetValue("Tier2/" & List, values)
             s.Run()
-            Assert.Equal(values.Length = 11, File.ReadAllText(Path.Combine(s.Folder, "out", "TOutput.txt")).Contains("HRA ran successfully"))
+            Assert.Equal(values.Split(","c).Length = 6, File.ReadAllText(Path.Combine(s.Folder, "out", "TOutput.txt")).Contains("HRA ran successfully"))
         Next
     End Sub
 
