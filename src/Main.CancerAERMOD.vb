@@ -43,19 +43,19 @@ Partial Module Main
         Dim firstdriver As String
         Dim seconddriver As String
 
-        Dim tempGLC As String
+        Dim LineRecord As String
 
         Dim RiskSum As Double
 
         Dim str2 As String
 
-        Dim RiskString As String
+        Dim ScenarioString As String
         Dim RiskSumRow(,) As Object
 
         Dim FOut As String
 
-        Dim KwStream As IO.StreamWriter
-        Dim KwStream2 As IO.StreamWriter = Nothing
+        Dim swCSV As IO.StreamWriter
+        Dim swBySrc As IO.StreamWriter = Nothing
 
         Dim u As Integer
         Dim i As Integer
@@ -76,13 +76,13 @@ Partial Module Main
 
         ' This StreamWriter constructor creates the file or overwrites an existing one. It never
         ' appends.
-        KwStream = New IO.StreamWriter(FOut)
+        swCSV = New IO.StreamWriter(FOut)
         str2 = ","
-        Dim datestring As String
-        datestring = "*HARP - HRACalc v" & version & " " & currdate & " - Cancer Risk -" & FileInputName
-        KwStream.WriteLine(datestring)
-        datestring = "REC,GRP,NETID,X,Y,CONC,POLID,POLABBREV,RISK_SUM,SCENARIO,DETAILS,INH_RISK,SOIL_RISK,DERMAL_RISK,MMILK_RISK,WATER_RISK,FISH_RISK,CROP_RISK,BEEF_RISK,DAIRY_RISK,PIG_RISK,CHICKEN_RISK,EGG_RISK,1ST_DRIVER,2ND_DRIVER"
-        KwStream.WriteLine(datestring)
+        Dim Header As String
+        Header = "*HARP - HRACalc v" & version & " " & currdate & " - Cancer Risk -" & FileInputName
+        swCSV.WriteLine(Header)
+        Header = "REC,GRP,NETID,X,Y,CONC,POLID,POLABBREV,RISK_SUM,SCENARIO,DETAILS,INH_RISK,SOIL_RISK,DERMAL_RISK,MMILK_RISK,WATER_RISK,FISH_RISK,CROP_RISK,BEEF_RISK,DAIRY_RISK,PIG_RISK,CHICKEN_RISK,EGG_RISK,1ST_DRIVER,2ND_DRIVER"
+        swCSV.WriteLine(Header)
 
         ' One row per receptor and 19 columns (0 to 18): five identity fields, the risk sum, the
         ' scenario string and twelve pathway risks. Rows are indexed by receptor number minus one,
@@ -97,10 +97,10 @@ Partial Module Main
             For i = 0 To xmlPollutantNum(0).InnerText - 1
 
 
-                Dim KrStream As IO.StreamReader
+                Dim srPlot As IO.StreamReader
                 ' Column 0 of row i holds the plot file read for coordinates, group, NETID and the
                 ' concentration used by every non-inhalation pathway.
-                KrStream = New IO.StreamReader(rectArrayGLCs(i, 0)) 'open plot file
+                srPlot = New IO.StreamReader(rectArrayGLCs(i, 0)) 'open plot file
 
                 Dim Postfilenum As Integer
                 ' When POSTFILECAN is set, a second file from column 3 supplies the concentration
@@ -112,79 +112,76 @@ Partial Module Main
                 End If
 
 
-                Dim KrStreamcan As IO.StreamReader
+                Dim srCanPlot As IO.StreamReader
                 ' When POSTFILECAN is set, this reader advances one line for every line of
-                ' KrStream. Line k of both files must therefore describe the same receptor, header
+                ' srPlot. Line k of both files must therefore describe the same receptor, header
                 ' lines included.
-                KrStreamcan = New IO.StreamReader(rectArrayGLCs(i, Postfilenum)) 'open plot file
+                srCanPlot = New IO.StreamReader(rectArrayGLCs(i, Postfilenum)) 'open plot file
 
-                Do While KrStream.Peek >= 0
-                    tempGLC = ""
-                    Dim tempCan As String = KrStream.ReadLine
-                    Dim tempConc As String = ""
+                Do While srPlot.Peek >= 0
+                    Dim plotLine As String = srPlot.ReadLine
+                    Dim canLine As String = ""
                     If POSTFILECAN = True Then
-                        tempConc = KrStreamcan.ReadLine
+                        canLine = srCanPlot.ReadLine
                     End If
 
-                    Dim line1 As String
+                    Dim firstChar As String
 
-                    line1 = Left(tempCan, 1)
+                    firstChar = Left(plotLine, 1)
 
                     ' Header lines start with "*" and reset the counter, so receptor numbering
                     ' restarts at 1 in each pollutant's file. Every file must list receptors in
                     ' the same order, because u is the only key used to add risks into RiskSumRow.
-                    If line1 = "*" Then
+                    If firstChar = "*" Then
                         u = 0
                     End If
 
-                    If line1 <> "*" Then
+                    If firstChar <> "*" Then
                         u = u + 1
 
                         ' Fixed-width plot file layout: X in columns 1-14, Y in 15-28,
                         ' concentration in 29-42, group at 80 and NETID at 100, each 8 wide. A
                         ' non-numeric field makes CDbl throw, which ends the run through the
                         ' Catch.
-                        Dim valconcCan As Double = CDbl(Mid(tempCan, 29, 14))
-                        Dim valconcConc As Double
+                        Dim plotConc As Double = CDbl(Mid(plotLine, 29, 14))
+                        Dim canConc As Double
                         If POSTFILECAN = True Then
-                            valconcConc = CDbl(Mid(tempConc, 29, 14))
+                            canConc = CDbl(Mid(canLine, 29, 14))
                         Else
-                            valconcConc = CDbl(0)
+                            canConc = 0
                         End If
 
-                        Dim outstring As String
+                        Dim tempGroup As String
                         Dim tempX As Double
                         Dim tempY As Double
                         Dim tempnetid As String
 
-                        outstring = RTrim(Mid(tempCan, 80, 8))
-                        tempX = CDbl(Left(tempCan, 14))
-                        tempY = CDbl(Mid(tempCan, 15, 14))
-                        tempnetid = RTrim(Mid(tempCan, 100, 8)) 'srcid
+                        tempGroup = RTrim(Mid(plotLine, 80, 8))
+                        tempX = CDbl(Left(plotLine, 14))
+                        tempY = CDbl(Mid(plotLine, 15, 14))
+                        tempnetid = RTrim(Mid(plotLine, 100, 8))
 
                         ' Row i + 2 of rectArrayPathway belongs to pollutant i. Column 2 feeds
                         ' water, pig, chicken and egg, column 3 feeds fish, and column 4 feeds
                         ' beef and dairy.
-                        Dim valPathway2 As Double = CDbl(rectArrayPathway(i + 2, 2))
-                        Dim valPathway4 As Double
-                        Dim valPathway3 As Double = CDbl(rectArrayPathway(i + 2, 3))
-                        valPathway4 = CDbl(rectArrayPathway(i + 2, 4))
+                        Dim WaterConc As Double = CDbl(rectArrayPathway(i + 2, 2))
+                        Dim PastureConc As Double
+                        Dim FishConc As Double = CDbl(rectArrayPathway(i + 2, 3))
+                        PastureConc = CDbl(rectArrayPathway(i + 2, 4))
 
                         ' This is the first eight CSV fields. The pollutant abbreviation is
                         ' wrapped in double quotes so that a comma inside it does not shift the
                         ' columns.
-                        tempGLC = u.ToString & str2 & outstring & str2 & tempnetid & str2 & tempX.ToString & str2 & tempY.ToString & str2 & valconcCan.ToString & str2 & rectArrayPol(i + 2, 0).ToString & str2 & _
+                        LineRecord = u.ToString & str2 & tempGroup & str2 & tempnetid & str2 & tempX.ToString & str2 & tempY.ToString & str2 & plotConc.ToString & str2 & rectArrayPol(i + 2, 0).ToString & str2 & _
                                   """" & rectArrayPol(i + 2, 1).ToString & """" & str2
 
 
                         'Build default percentile for adult populations (3-70 yrs)
-                        Dim varCalcMethod As String
-                        varCalcMethod = CalcMethod
                         ' "Derived" starts at HighEnd for every pathway. That first pass only
                         ' ranks the pathways, and the final pass further down lowers all but the
                         ' top two to Mean. Any other CalcMethod value leaves IntakePercentile as
                         ' it was.
-                        Select Case varCalcMethod
+                        Select Case CalcMethod
                             Case "HighEnd"
                                 IntakePercentile = "HighEnd"
                             Case "Mean"
@@ -193,25 +190,25 @@ Partial Module Main
                                 IntakePercentile = "HighEnd"
                         End Select
 
-                        Dim tempvarDBRType1 As String
+                        Dim InhDBRType As String
 
                         ' RMP combined with Derived falls back to LongTerm24HR, and an
                         ' unrecognised DBRType1 also becomes LongTerm24HR. This mapped value is
-                        ' passed only to the inhalation calls that use valconcConc.
+                        ' passed only to the inhalation calls that use canConc.
                         If DBRType1 = "RMP" And CalcMethod = "Derived" Then
-                            tempvarDBRType1 = "LongTerm24HR"
+                            InhDBRType = "LongTerm24HR"
                         ElseIf DBRType1 = "RMP" And CalcMethod = "HighEnd" Then
-                            tempvarDBRType1 = "RMP"
+                            InhDBRType = "RMP"
                         ElseIf DBRType1 = "LongTerm24HR" Then
-                            tempvarDBRType1 = "LongTerm24HR"
+                            InhDBRType = "LongTerm24HR"
                         ElseIf DBRType1 = "SedentaryPassive8HR" Then
-                            tempvarDBRType1 = "SedentaryPassive8HR"
+                            InhDBRType = "SedentaryPassive8HR"
                         ElseIf DBRType1 = "Light8HR" Then
-                            tempvarDBRType1 = "Light8HR"
+                            InhDBRType = "Light8HR"
                         ElseIf DBRType1 = "Moderate8HR" Then
-                            tempvarDBRType1 = "Moderate8HR"
+                            InhDBRType = "Moderate8HR"
                         Else
-                            tempvarDBRType1 = "LongTerm24HR"
+                            InhDBRType = "LongTerm24HR"
                         End If
 
                         ' Pathway flags are not changed inside this loop. A pathway whose flag is
@@ -222,11 +219,11 @@ Partial Module Main
                             Dim CInhRisk As InhRisk
 
                             If POSTFILECAN = True Then
-                                ' Inhalation takes valconcConc from the second file when
-                                ' POSTFILECAN is set. Every other pathway uses valconcCan.
-                                CInhRisk = InhalationCalc(FlagTier2, valconcConc, GLCAdjFactor, Val(rectArrayPol(i + 2, 3)), RecType, CalcMethod, WorkerEF, tempvarDBRType1, IntakePercentile, IntakePercentile, FlagFAH3rdTrito16, FlagFAH16to70)
+                                ' Inhalation takes canConc from the second file when
+                                ' POSTFILECAN is set. Every other pathway uses plotConc.
+                                CInhRisk = InhalationCalc(FlagTier2, canConc, GLCAdjFactor, Val(rectArrayPol(i + 2, 3)), RecType, CalcMethod, WorkerEF, InhDBRType, IntakePercentile, IntakePercentile, FlagFAH3rdTrito16, FlagFAH16to70)
                             Else
-                                CInhRisk = InhalationCalc(FlagTier2, valconcCan, GLCAdjFactor, Val(rectArrayPol(i + 2, 3)), RecType, CalcMethod, WorkerEF, DBRType1, IntakePercentile, IntakePercentile, FlagFAH3rdTrito16, FlagFAH16to70)
+                                CInhRisk = InhalationCalc(FlagTier2, plotConc, GLCAdjFactor, Val(rectArrayPol(i + 2, 3)), RecType, CalcMethod, WorkerEF, DBRType1, IntakePercentile, IntakePercentile, FlagFAH3rdTrito16, FlagFAH16to70)
                             End If
 
                             InhRisk = CInhRisk.Cancer
@@ -241,7 +238,7 @@ Partial Module Main
                         If FlagSoil = True Then
                             Dim CSoilRisk As SoilRisk
 
-                            CSoilRisk = SoilCalc(FlagTier2, valconcCan, Val(rectArrayPol(i + 2, 4)), RecType, CalcMethod, WorkerEF, SoilMixingRate, Deposition, IntakePercentile, IntakePercentile, Val(rectArrayPol(i + 2, 74)), Val(rectArrayPol(i + 2, 75)))
+                            CSoilRisk = SoilCalc(FlagTier2, plotConc, Val(rectArrayPol(i + 2, 4)), RecType, CalcMethod, WorkerEF, SoilMixingRate, Deposition, IntakePercentile, IntakePercentile, Val(rectArrayPol(i + 2, 74)), Val(rectArrayPol(i + 2, 75)))
                             SoilRisk = CSoilRisk.Cancer
                             MMSoilDose = CSoilRisk.MMCancerDose
 
@@ -250,7 +247,7 @@ Partial Module Main
                         If FlagDermal = True Then
                             Dim CDermalRisk As DermalRisk
 
-                            CDermalRisk = DermalCalc(FlagTier2, valconcCan, Val(rectArrayPol(i + 2, 4)), RecType, CalcMethod, SoilMixingRate, Deposition, IntakePercentile, IntakePercentile, Val(rectArrayPol(i + 2, 74)), Val(rectArrayPol(i + 2, 78)), DermalClimate)
+                            CDermalRisk = DermalCalc(FlagTier2, plotConc, Val(rectArrayPol(i + 2, 4)), RecType, CalcMethod, SoilMixingRate, Deposition, IntakePercentile, IntakePercentile, Val(rectArrayPol(i + 2, 74)), Val(rectArrayPol(i + 2, 78)), DermalClimate)
                             DermalRisk = CDermalRisk.Cancer
                             MMDermDose = CDermalRisk.MMCancerDose
 
@@ -259,7 +256,7 @@ Partial Module Main
                         If FlagWater = True Then
                             Dim CWaterRisk As WaterRisk
 
-                            CWaterRisk = WaterCalc(FlagTier2, valPathway2, Val(rectArrayPol(i + 2, 4)), RecType, CalcMethod, WorkerEF, Deposition, IntakePercentile, IntakePercentile, HWaterSA, HWaterVolume, HWaterVolYear, HWaterFraction)
+                            CWaterRisk = WaterCalc(FlagTier2, WaterConc, Val(rectArrayPol(i + 2, 4)), RecType, CalcMethod, WorkerEF, Deposition, IntakePercentile, IntakePercentile, HWaterSA, HWaterVolume, HWaterVolYear, HWaterFraction)
                             WaterRisk = CWaterRisk.Cancer
                             MMWaterDose = CWaterRisk.MMCancerDose
 
@@ -268,7 +265,7 @@ Partial Module Main
                         If FlagFish = True Then
                             Dim CFishRisk As FishRisk
 
-                            CFishRisk = FishCalc(FlagTier2, valPathway3, Val(rectArrayPol(i + 2, 4)), RecType, CalcMethod, WorkerEF, Deposition, IntakePercentile, IntakePercentile, FWaterSA, FWaterVolume, FWaterVolYear, FWaterFraction, Val(rectArrayPol(i + 2, 76)))
+                            CFishRisk = FishCalc(FlagTier2, FishConc, Val(rectArrayPol(i + 2, 4)), RecType, CalcMethod, WorkerEF, Deposition, IntakePercentile, IntakePercentile, FWaterSA, FWaterVolume, FWaterVolYear, FWaterFraction, Val(rectArrayPol(i + 2, 76)))
                             FishRisk = CFishRisk.Cancer
                             MMFishDose = CFishRisk.MMCancerDose
                         End If
@@ -279,10 +276,10 @@ Partial Module Main
                             Dim CRootRisk As RootRisk
                             Dim CProtectedRisk As ProtectedRisk
 
-                            CExposedRisk = ExposedCalc(FlagTier2, valconcCan, Val(rectArrayPol(i + 2, 4)), RecType, CalcMethod, WorkerEF, 0.15, Deposition, IntakePercentile, IntakePercentile, Val(rectArrayPol(i + 2, 74)), Val(rectArrayPol(i + 2, 75)), Val(rectArrayPol(i + 2, 66)), HExposed)
-                            CLeafyRisk = LeafyCalc(FlagTier2, valconcCan, Val(rectArrayPol(i + 2, 4)), RecType, CalcMethod, WorkerEF, 0.15, Deposition, IntakePercentile, IntakePercentile, Val(rectArrayPol(i + 2, 74)), Val(rectArrayPol(i + 2, 75)), Val(rectArrayPol(i + 2, 65)), HLeafy)
-                            CRootRisk = RootCalc(FlagTier2, valconcCan, Val(rectArrayPol(i + 2, 4)), RecType, CalcMethod, WorkerEF, 0.15, Deposition, IntakePercentile, IntakePercentile, Val(rectArrayPol(i + 2, 74)), Val(rectArrayPol(i + 2, 75)), Val(rectArrayPol(i + 2, 68)), HRoot)
-                            CProtectedRisk = ProtectedCalc(FlagTier2, valconcCan, Val(rectArrayPol(i + 2, 4)), RecType, CalcMethod, WorkerEF, 0.15, Deposition, IntakePercentile, IntakePercentile, Val(rectArrayPol(i + 2, 74)), Val(rectArrayPol(i + 2, 75)), Val(rectArrayPol(i + 2, 67)), HProtected)
+                            CExposedRisk = ExposedCalc(FlagTier2, plotConc, Val(rectArrayPol(i + 2, 4)), RecType, CalcMethod, WorkerEF, 0.15, Deposition, IntakePercentile, IntakePercentile, Val(rectArrayPol(i + 2, 74)), Val(rectArrayPol(i + 2, 75)), Val(rectArrayPol(i + 2, 66)), HExposed)
+                            CLeafyRisk = LeafyCalc(FlagTier2, plotConc, Val(rectArrayPol(i + 2, 4)), RecType, CalcMethod, WorkerEF, 0.15, Deposition, IntakePercentile, IntakePercentile, Val(rectArrayPol(i + 2, 74)), Val(rectArrayPol(i + 2, 75)), Val(rectArrayPol(i + 2, 65)), HLeafy)
+                            CRootRisk = RootCalc(FlagTier2, plotConc, Val(rectArrayPol(i + 2, 4)), RecType, CalcMethod, WorkerEF, 0.15, Deposition, IntakePercentile, IntakePercentile, Val(rectArrayPol(i + 2, 74)), Val(rectArrayPol(i + 2, 75)), Val(rectArrayPol(i + 2, 68)), HRoot)
+                            CProtectedRisk = ProtectedCalc(FlagTier2, plotConc, Val(rectArrayPol(i + 2, 4)), RecType, CalcMethod, WorkerEF, 0.15, Deposition, IntakePercentile, IntakePercentile, Val(rectArrayPol(i + 2, 74)), Val(rectArrayPol(i + 2, 75)), Val(rectArrayPol(i + 2, 67)), HProtected)
 
                             ' Crop risk and dose are the sums of four crop types. Each type passes
                             ' its own pollutant column (66, 65, 68, 67) and its own H fraction.
@@ -295,7 +292,7 @@ Partial Module Main
                         If FlagBeef = True Then
                             Dim BBeefRisk As BeefRisk
 
-                            BBeefRisk = BeefCalc(FlagTier2, valPathway4, valPathway4, Val(rectArrayPol(i + 2, 4)), RecType, CalcMethod, WorkerEF, 0.15, Deposition, IntakePercentile, IntakePercentile, Val(rectArrayPol(i + 2, 74)), Val(rectArrayPol(i + 2, 75)), BDWaterSA, BDWaterVolume, BDWaterVolYear, BWaterFraction, 0, BGrazingFraction, HBeef, Val(rectArrayPol(i + 2, 65)), Val(rectArrayPol(i + 2, 72)))
+                            BBeefRisk = BeefCalc(FlagTier2, PastureConc, PastureConc, Val(rectArrayPol(i + 2, 4)), RecType, CalcMethod, WorkerEF, 0.15, Deposition, IntakePercentile, IntakePercentile, Val(rectArrayPol(i + 2, 74)), Val(rectArrayPol(i + 2, 75)), BDWaterSA, BDWaterVolume, BDWaterVolYear, BWaterFraction, 0, BGrazingFraction, HBeef, Val(rectArrayPol(i + 2, 65)), Val(rectArrayPol(i + 2, 72)))
                             BeefRisk = BBeefRisk.Cancer
 
                             MMBeefDose = BBeefRisk.MMCancerDose
@@ -305,7 +302,7 @@ Partial Module Main
 
                             Dim DDairyRisk As DairyRisk
 
-                            DDairyRisk = DairyCalc(FlagTier2, valPathway4, valPathway4, Val(rectArrayPol(i + 2, 4)), RecType, CalcMethod, WorkerEF, 0.15, Deposition, IntakePercentile, IntakePercentile, Val(rectArrayPol(i + 2, 74)), Val(rectArrayPol(i + 2, 75)), BDWaterSA, BDWaterVolume, BDWaterVolYear, BWaterFraction, 0, DGrazingFraction, HDairy, Val(rectArrayPol(i + 2, 65)), Val(rectArrayPol(i + 2, 69)))
+                            DDairyRisk = DairyCalc(FlagTier2, PastureConc, PastureConc, Val(rectArrayPol(i + 2, 4)), RecType, CalcMethod, WorkerEF, 0.15, Deposition, IntakePercentile, IntakePercentile, Val(rectArrayPol(i + 2, 74)), Val(rectArrayPol(i + 2, 75)), BDWaterSA, BDWaterVolume, BDWaterVolYear, BWaterFraction, 0, DGrazingFraction, HDairy, Val(rectArrayPol(i + 2, 65)), Val(rectArrayPol(i + 2, 69)))
                             DairyRisk = DDairyRisk.Cancer
 
                             MMDairyDose = DDairyRisk.MMCancerDose
@@ -314,7 +311,7 @@ Partial Module Main
 
                         If FlagPig = True Then
                             Dim PPorkRisk As PorkRisk
-                            PPorkRisk = PorkCalc(FlagTier2, valconcCan, valPathway2, Val(rectArrayPol(i + 2, 4)), RecType, CalcMethod, WorkerEF, 0.15, Deposition, IntakePercentile, IntakePercentile, Val(rectArrayPol(i + 2, 74)), Val(rectArrayPol(i + 2, 75)), PCWaterSA, PCWaterVolume, PCWaterVolYear, PWaterFraction, PFOnsiteFeed, PFGround, HPork, Val(rectArrayPol(i + 2, 73)), Val(rectArrayPol(i + 2, 65)), Val(rectArrayPol(i + 2, 66)), Val(rectArrayPol(i + 2, 67)), Val(rectArrayPol(i + 2, 68)), PFLeafy, PFExposed, PFProtected, PFRoot)
+                            PPorkRisk = PorkCalc(FlagTier2, plotConc, WaterConc, Val(rectArrayPol(i + 2, 4)), RecType, CalcMethod, WorkerEF, 0.15, Deposition, IntakePercentile, IntakePercentile, Val(rectArrayPol(i + 2, 74)), Val(rectArrayPol(i + 2, 75)), PCWaterSA, PCWaterVolume, PCWaterVolYear, PWaterFraction, PFOnsiteFeed, PFGround, HPork, Val(rectArrayPol(i + 2, 73)), Val(rectArrayPol(i + 2, 65)), Val(rectArrayPol(i + 2, 66)), Val(rectArrayPol(i + 2, 67)), Val(rectArrayPol(i + 2, 68)), PFLeafy, PFExposed, PFProtected, PFRoot)
                             PigRisk = PPorkRisk.Cancer
 
                             MMPigDose = PPorkRisk.MMCancerDose
@@ -322,7 +319,7 @@ Partial Module Main
 
                         If FlagChicken = True Then
                             Dim PPoultryRisk As PoultryRisk
-                            PPoultryRisk = PoultryCalc(FlagTier2, valconcCan, valPathway2, Val(rectArrayPol(i + 2, 4)), RecType, CalcMethod, WorkerEF, 0.15, Deposition, IntakePercentile, IntakePercentile, Val(rectArrayPol(i + 2, 74)), Val(rectArrayPol(i + 2, 75)), PCWaterSA, PCWaterVolume, PCWaterVolYear, CWaterFraction, CFOnsiteFeed, CFGround, HPoultry, Val(rectArrayPol(i + 2, 71)), Val(rectArrayPol(i + 2, 65)), Val(rectArrayPol(i + 2, 66)), Val(rectArrayPol(i + 2, 67)), Val(rectArrayPol(i + 2, 68)), PFLeafy, PFExposed, PFProtected, PFRoot)
+                            PPoultryRisk = PoultryCalc(FlagTier2, plotConc, WaterConc, Val(rectArrayPol(i + 2, 4)), RecType, CalcMethod, WorkerEF, 0.15, Deposition, IntakePercentile, IntakePercentile, Val(rectArrayPol(i + 2, 74)), Val(rectArrayPol(i + 2, 75)), PCWaterSA, PCWaterVolume, PCWaterVolYear, CWaterFraction, CFOnsiteFeed, CFGround, HPoultry, Val(rectArrayPol(i + 2, 71)), Val(rectArrayPol(i + 2, 65)), Val(rectArrayPol(i + 2, 66)), Val(rectArrayPol(i + 2, 67)), Val(rectArrayPol(i + 2, 68)), PFLeafy, PFExposed, PFProtected, PFRoot)
                             ChickenRisk = PPoultryRisk.Cancer
 
                             MMChickenDose = PPoultryRisk.MMCancerDose
@@ -331,7 +328,7 @@ Partial Module Main
 
                         If FlagEgg = True Then
                             Dim EEggsRisk As EggsRisk
-                            EEggsRisk = EggsCalc(FlagTier2, valconcCan, valPathway2, Val(rectArrayPol(i + 2, 4)), RecType, CalcMethod, WorkerEF, 0.15, Deposition, IntakePercentile, IntakePercentile, Val(rectArrayPol(i + 2, 74)), Val(rectArrayPol(i + 2, 75)), PCWaterSA, PCWaterVolume, PCWaterVolYear, EWaterFraction, EFOnsiteFeed, EFGround, HEggs, Val(rectArrayPol(i + 2, 70)), Val(rectArrayPol(i + 2, 65)), Val(rectArrayPol(i + 2, 66)), Val(rectArrayPol(i + 2, 67)), Val(rectArrayPol(i + 2, 68)), PFLeafy, PFExposed, PFProtected, PFRoot)
+                            EEggsRisk = EggsCalc(FlagTier2, plotConc, WaterConc, Val(rectArrayPol(i + 2, 4)), RecType, CalcMethod, WorkerEF, 0.15, Deposition, IntakePercentile, IntakePercentile, Val(rectArrayPol(i + 2, 74)), Val(rectArrayPol(i + 2, 75)), PCWaterSA, PCWaterVolume, PCWaterVolYear, EWaterFraction, EFOnsiteFeed, EFGround, HEggs, Val(rectArrayPol(i + 2, 70)), Val(rectArrayPol(i + 2, 65)), Val(rectArrayPol(i + 2, 66)), Val(rectArrayPol(i + 2, 67)), Val(rectArrayPol(i + 2, 68)), PFLeafy, PFExposed, PFProtected, PFRoot)
                             EggRisk = EEggsRisk.Cancer
 
                             MMEggDose = EEggsRisk.MMCancerDose
@@ -459,9 +456,9 @@ Partial Module Main
                                     Dim MIInhRisk As InhRisk
 
                                     If POSTFILECAN = True Then
-                                        MIInhRisk = InhalationCalc(FlagTier2, valconcConc, GLCAdjFactor, Val(rectArrayPol(i + 2, 3)), RecType, CalcMethod, WorkerEF, tempvarDBRType1, IntakePercentile, MMIntake.Inh, FlagFAH3rdTrito16, FlagFAH16to70)
+                                        MIInhRisk = InhalationCalc(FlagTier2, canConc, GLCAdjFactor, Val(rectArrayPol(i + 2, 3)), RecType, CalcMethod, WorkerEF, InhDBRType, IntakePercentile, MMIntake.Inh, FlagFAH3rdTrito16, FlagFAH16to70)
                                     Else
-                                        MIInhRisk = InhalationCalc(FlagTier2, valconcCan, GLCAdjFactor, Val(rectArrayPol(i + 2, 3)), RecType, CalcMethod, WorkerEF, DBRType1, IntakePercentile, MMIntake.Inh, FlagFAH3rdTrito16, FlagFAH16to70)
+                                        MIInhRisk = InhalationCalc(FlagTier2, plotConc, GLCAdjFactor, Val(rectArrayPol(i + 2, 3)), RecType, CalcMethod, WorkerEF, DBRType1, IntakePercentile, MMIntake.Inh, FlagFAH3rdTrito16, FlagFAH16to70)
                                     End If
                                     MMDose = MIInhRisk.MMCancerDose
 
@@ -471,7 +468,7 @@ Partial Module Main
 
                                     Dim MISoilRisk As SoilRisk
 
-                                    MISoilRisk = SoilCalc(FlagTier2, valconcCan, Val(rectArrayPol(i + 2, 4)), RecType, CalcMethod, WorkerEF, SoilMixingRate, Deposition, IntakePercentile, MMIntake.Soil, Val(rectArrayPol(i + 2, 74)), Val(rectArrayPol(i + 2, 75)))
+                                    MISoilRisk = SoilCalc(FlagTier2, plotConc, Val(rectArrayPol(i + 2, 4)), RecType, CalcMethod, WorkerEF, SoilMixingRate, Deposition, IntakePercentile, MMIntake.Soil, Val(rectArrayPol(i + 2, 74)), Val(rectArrayPol(i + 2, 75)))
                                     MMSoilDose = MISoilRisk.MMCancerDose
 
                                 End If
@@ -479,7 +476,7 @@ Partial Module Main
                                 If FlagDermal = True Then
                                     Dim MIDermalRisk As DermalRisk
 
-                                    MIDermalRisk = DermalCalc(FlagTier2, valconcCan, Val(rectArrayPol(i + 2, 4)), RecType, CalcMethod, SoilMixingRate, Deposition, IntakePercentile, MMIntake.Derm, Val(rectArrayPol(i + 2, 74)), Val(rectArrayPol(i + 2, 78)), DermalClimate)
+                                    MIDermalRisk = DermalCalc(FlagTier2, plotConc, Val(rectArrayPol(i + 2, 4)), RecType, CalcMethod, SoilMixingRate, Deposition, IntakePercentile, MMIntake.Derm, Val(rectArrayPol(i + 2, 74)), Val(rectArrayPol(i + 2, 78)), DermalClimate)
                                     MMDermDose = MIDermalRisk.MMCancerDose
 
                                 End If
@@ -487,7 +484,7 @@ Partial Module Main
                                 If FlagWater = True Then
                                     Dim MIWaterRisk As WaterRisk
 
-                                    MIWaterRisk = WaterCalc(FlagTier2, valPathway2, Val(rectArrayPol(i + 2, 4)), RecType, CalcMethod, WorkerEF, Deposition, IntakePercentile, MMIntake.Water, HWaterSA, HWaterVolume, HWaterVolYear, HWaterFraction)
+                                    MIWaterRisk = WaterCalc(FlagTier2, WaterConc, Val(rectArrayPol(i + 2, 4)), RecType, CalcMethod, WorkerEF, Deposition, IntakePercentile, MMIntake.Water, HWaterSA, HWaterVolume, HWaterVolYear, HWaterFraction)
 
                                     MMWaterDose = MIWaterRisk.MMCancerDose
                                 End If
@@ -495,7 +492,7 @@ Partial Module Main
                                 If FlagFish = True Then
                                     Dim MIFishRisk As FishRisk
 
-                                    MIFishRisk = FishCalc(FlagTier2, valPathway3, Val(rectArrayPol(i + 2, 4)), RecType, CalcMethod, WorkerEF, Deposition, IntakePercentile, MMIntake.Fish, FWaterSA, FWaterVolume, FWaterVolYear, FWaterFraction, Val(rectArrayPol(i + 2, 76)))
+                                    MIFishRisk = FishCalc(FlagTier2, FishConc, Val(rectArrayPol(i + 2, 4)), RecType, CalcMethod, WorkerEF, Deposition, IntakePercentile, MMIntake.Fish, FWaterSA, FWaterVolume, FWaterVolYear, FWaterFraction, Val(rectArrayPol(i + 2, 76)))
                                     MMFishDose = MIFishRisk.MMCancerDose
                                 End If
 
@@ -505,10 +502,10 @@ Partial Module Main
                                     Dim MICRootRisk As RootRisk
                                     Dim MICProtectedRisk As ProtectedRisk
 
-                                    MICExposedRisk = ExposedCalc(FlagTier2, valconcCan, Val(rectArrayPol(i + 2, 4)), RecType, CalcMethod, WorkerEF, 0.15, Deposition, IntakePercentile, MMIntake.Crop, Val(rectArrayPol(i + 2, 74)), Val(rectArrayPol(i + 2, 75)), Val(rectArrayPol(i + 2, 66)), HExposed)
-                                    MICLeafyRisk = LeafyCalc(FlagTier2, valconcCan, Val(rectArrayPol(i + 2, 4)), RecType, CalcMethod, WorkerEF, 0.15, Deposition, IntakePercentile, MMIntake.Crop, Val(rectArrayPol(i + 2, 74)), Val(rectArrayPol(i + 2, 75)), Val(rectArrayPol(i + 2, 65)), HLeafy)
-                                    MICRootRisk = RootCalc(FlagTier2, valconcCan, Val(rectArrayPol(i + 2, 4)), RecType, CalcMethod, WorkerEF, 0.15, Deposition, IntakePercentile, MMIntake.Crop, Val(rectArrayPol(i + 2, 74)), Val(rectArrayPol(i + 2, 75)), Val(rectArrayPol(i + 2, 68)), HRoot)
-                                    MICProtectedRisk = ProtectedCalc(FlagTier2, valconcCan, Val(rectArrayPol(i + 2, 4)), RecType, CalcMethod, WorkerEF, 0.15, Deposition, IntakePercentile, MMIntake.Crop, Val(rectArrayPol(i + 2, 74)), Val(rectArrayPol(i + 2, 75)), Val(rectArrayPol(i + 2, 67)), HProtected)
+                                    MICExposedRisk = ExposedCalc(FlagTier2, plotConc, Val(rectArrayPol(i + 2, 4)), RecType, CalcMethod, WorkerEF, 0.15, Deposition, IntakePercentile, MMIntake.Crop, Val(rectArrayPol(i + 2, 74)), Val(rectArrayPol(i + 2, 75)), Val(rectArrayPol(i + 2, 66)), HExposed)
+                                    MICLeafyRisk = LeafyCalc(FlagTier2, plotConc, Val(rectArrayPol(i + 2, 4)), RecType, CalcMethod, WorkerEF, 0.15, Deposition, IntakePercentile, MMIntake.Crop, Val(rectArrayPol(i + 2, 74)), Val(rectArrayPol(i + 2, 75)), Val(rectArrayPol(i + 2, 65)), HLeafy)
+                                    MICRootRisk = RootCalc(FlagTier2, plotConc, Val(rectArrayPol(i + 2, 4)), RecType, CalcMethod, WorkerEF, 0.15, Deposition, IntakePercentile, MMIntake.Crop, Val(rectArrayPol(i + 2, 74)), Val(rectArrayPol(i + 2, 75)), Val(rectArrayPol(i + 2, 68)), HRoot)
+                                    MICProtectedRisk = ProtectedCalc(FlagTier2, plotConc, Val(rectArrayPol(i + 2, 4)), RecType, CalcMethod, WorkerEF, 0.15, Deposition, IntakePercentile, MMIntake.Crop, Val(rectArrayPol(i + 2, 74)), Val(rectArrayPol(i + 2, 75)), Val(rectArrayPol(i + 2, 67)), HProtected)
 
                                     MMCropDose = MICExposedRisk.MMCancerDose + MICLeafyRisk.MMCancerDose + MICRootRisk.MMCancerDose + MICProtectedRisk.MMCancerDose
 
@@ -517,7 +514,7 @@ Partial Module Main
                                 If FlagBeef = True Then
                                     Dim MIBBeefRisk As BeefRisk
 
-                                    MIBBeefRisk = BeefCalc(FlagTier2, valPathway4, valPathway4, Val(rectArrayPol(i + 2, 4)), RecType, CalcMethod, WorkerEF, 0.15, Deposition, IntakePercentile, MMIntake.Beef, Val(rectArrayPol(i + 2, 74)), Val(rectArrayPol(i + 2, 75)), BDWaterSA, BDWaterVolume, BDWaterVolYear, BWaterFraction, 0, BGrazingFraction, HBeef, Val(rectArrayPol(i + 2, 65)), Val(rectArrayPol(i + 2, 72)))
+                                    MIBBeefRisk = BeefCalc(FlagTier2, PastureConc, PastureConc, Val(rectArrayPol(i + 2, 4)), RecType, CalcMethod, WorkerEF, 0.15, Deposition, IntakePercentile, MMIntake.Beef, Val(rectArrayPol(i + 2, 74)), Val(rectArrayPol(i + 2, 75)), BDWaterSA, BDWaterVolume, BDWaterVolYear, BWaterFraction, 0, BGrazingFraction, HBeef, Val(rectArrayPol(i + 2, 65)), Val(rectArrayPol(i + 2, 72)))
                                     MMBeefDose = MIBBeefRisk.MMCancerDose
 
                                 End If
@@ -526,7 +523,7 @@ Partial Module Main
 
                                     Dim MIDDairyRisk As DairyRisk
 
-                                    MIDDairyRisk = DairyCalc(FlagTier2, valPathway4, valPathway4, Val(rectArrayPol(i + 2, 4)), RecType, CalcMethod, WorkerEF, 0.15, Deposition, IntakePercentile, MMIntake.Dairy, Val(rectArrayPol(i + 2, 74)), Val(rectArrayPol(i + 2, 75)), BDWaterSA, BDWaterVolume, BDWaterVolYear, BWaterFraction, 0, DGrazingFraction, HDairy, Val(rectArrayPol(i + 2, 65)), Val(rectArrayPol(i + 2, 69)))
+                                    MIDDairyRisk = DairyCalc(FlagTier2, PastureConc, PastureConc, Val(rectArrayPol(i + 2, 4)), RecType, CalcMethod, WorkerEF, 0.15, Deposition, IntakePercentile, MMIntake.Dairy, Val(rectArrayPol(i + 2, 74)), Val(rectArrayPol(i + 2, 75)), BDWaterSA, BDWaterVolume, BDWaterVolYear, BWaterFraction, 0, DGrazingFraction, HDairy, Val(rectArrayPol(i + 2, 65)), Val(rectArrayPol(i + 2, 69)))
                                     MMDairyDose = MIDDairyRisk.MMCancerDose
 
                                 End If
@@ -534,19 +531,19 @@ Partial Module Main
 
                                 If FlagPig = True Then
                                     Dim MIPPorkRisk As PorkRisk
-                                    MIPPorkRisk = PorkCalc(FlagTier2, valconcCan, valPathway2, Val(rectArrayPol(i + 2, 4)), RecType, CalcMethod, WorkerEF, 0.15, Deposition, IntakePercentile, MMIntake.Pig, Val(rectArrayPol(i + 2, 74)), Val(rectArrayPol(i + 2, 75)), PCWaterSA, PCWaterVolume, PCWaterVolYear, PWaterFraction, PFOnsiteFeed, PFGround, HPork, Val(rectArrayPol(i + 2, 73)), Val(rectArrayPol(i + 2, 65)), Val(rectArrayPol(i + 2, 66)), Val(rectArrayPol(i + 2, 67)), Val(rectArrayPol(i + 2, 68)), PFLeafy, PFExposed, PFProtected, PFRoot)
+                                    MIPPorkRisk = PorkCalc(FlagTier2, plotConc, WaterConc, Val(rectArrayPol(i + 2, 4)), RecType, CalcMethod, WorkerEF, 0.15, Deposition, IntakePercentile, MMIntake.Pig, Val(rectArrayPol(i + 2, 74)), Val(rectArrayPol(i + 2, 75)), PCWaterSA, PCWaterVolume, PCWaterVolYear, PWaterFraction, PFOnsiteFeed, PFGround, HPork, Val(rectArrayPol(i + 2, 73)), Val(rectArrayPol(i + 2, 65)), Val(rectArrayPol(i + 2, 66)), Val(rectArrayPol(i + 2, 67)), Val(rectArrayPol(i + 2, 68)), PFLeafy, PFExposed, PFProtected, PFRoot)
                                     MMPigDose = MIPPorkRisk.MMCancerDose
                                 End If
 
                                 If FlagChicken = True Then
                                     Dim MIPPoultryRisk As PoultryRisk
-                                    MIPPoultryRisk = PoultryCalc(FlagTier2, valconcCan, valPathway2, Val(rectArrayPol(i + 2, 4)), RecType, CalcMethod, WorkerEF, 0.15, Deposition, IntakePercentile, MMIntake.Chick, Val(rectArrayPol(i + 2, 74)), Val(rectArrayPol(i + 2, 75)), PCWaterSA, PCWaterVolume, PCWaterVolYear, CWaterFraction, CFOnsiteFeed, CFGround, HPoultry, Val(rectArrayPol(i + 2, 71)), Val(rectArrayPol(i + 2, 65)), Val(rectArrayPol(i + 2, 66)), Val(rectArrayPol(i + 2, 67)), Val(rectArrayPol(i + 2, 68)), PFLeafy, PFExposed, PFProtected, PFRoot)
+                                    MIPPoultryRisk = PoultryCalc(FlagTier2, plotConc, WaterConc, Val(rectArrayPol(i + 2, 4)), RecType, CalcMethod, WorkerEF, 0.15, Deposition, IntakePercentile, MMIntake.Chick, Val(rectArrayPol(i + 2, 74)), Val(rectArrayPol(i + 2, 75)), PCWaterSA, PCWaterVolume, PCWaterVolYear, CWaterFraction, CFOnsiteFeed, CFGround, HPoultry, Val(rectArrayPol(i + 2, 71)), Val(rectArrayPol(i + 2, 65)), Val(rectArrayPol(i + 2, 66)), Val(rectArrayPol(i + 2, 67)), Val(rectArrayPol(i + 2, 68)), PFLeafy, PFExposed, PFProtected, PFRoot)
                                     MMChickenDose = MIPPoultryRisk.MMCancerDose
                                 End If
 
                                 If FlagEgg = True Then
                                     Dim MIEEggsRisk As EggsRisk
-                                    MIEEggsRisk = EggsCalc(FlagTier2, valconcCan, valPathway2, Val(rectArrayPol(i + 2, 4)), RecType, CalcMethod, WorkerEF, 0.15, Deposition, IntakePercentile, MMIntake.Egg, Val(rectArrayPol(i + 2, 74)), Val(rectArrayPol(i + 2, 75)), PCWaterSA, PCWaterVolume, PCWaterVolYear, EWaterFraction, EFOnsiteFeed, EFGround, HEggs, Val(rectArrayPol(i + 2, 70)), Val(rectArrayPol(i + 2, 65)), Val(rectArrayPol(i + 2, 66)), Val(rectArrayPol(i + 2, 67)), Val(rectArrayPol(i + 2, 68)), PFLeafy, PFExposed, PFProtected, PFRoot)
+                                    MIEEggsRisk = EggsCalc(FlagTier2, plotConc, WaterConc, Val(rectArrayPol(i + 2, 4)), RecType, CalcMethod, WorkerEF, 0.15, Deposition, IntakePercentile, MMIntake.Egg, Val(rectArrayPol(i + 2, 74)), Val(rectArrayPol(i + 2, 75)), PCWaterSA, PCWaterVolume, PCWaterVolYear, EWaterFraction, EFOnsiteFeed, EFGround, HEggs, Val(rectArrayPol(i + 2, 70)), Val(rectArrayPol(i + 2, 65)), Val(rectArrayPol(i + 2, 66)), Val(rectArrayPol(i + 2, 67)), Val(rectArrayPol(i + 2, 68)), PFLeafy, PFExposed, PFProtected, PFRoot)
                                     MMEggDose = MIEEggsRisk.MMCancerDose
 
                                 End If
@@ -653,32 +650,27 @@ Partial Module Main
                             If FlagInh = True Then
 
 
-                                Dim InIInhRisk As InhRisk
+                                Dim IInhRisk As InhRisk
 
                                 If POSTFILECAN = True Then
-                                    InIInhRisk = InhalationCalc(FlagTier2, valconcConc, GLCAdjFactor, Val(rectArrayPol(i + 2, 3)), RecType, CalcMethod, WorkerEF, tempvarDBRType1, DIntake.Inh, MMIntake.Inh, FlagFAH3rdTrito16, FlagFAH16to70)
+                                    IInhRisk = InhalationCalc(FlagTier2, canConc, GLCAdjFactor, Val(rectArrayPol(i + 2, 3)), RecType, CalcMethod, WorkerEF, InhDBRType, DIntake.Inh, MMIntake.Inh, FlagFAH3rdTrito16, FlagFAH16to70)
                                 Else
-                                    InIInhRisk = InhalationCalc(FlagTier2, valconcCan, GLCAdjFactor, Val(rectArrayPol(i + 2, 3)), RecType, CalcMethod, WorkerEF, DBRType1, DIntake.Inh, MMIntake.Inh, FlagFAH3rdTrito16, FlagFAH16to70)
+                                    IInhRisk = InhalationCalc(FlagTier2, plotConc, GLCAdjFactor, Val(rectArrayPol(i + 2, 3)), RecType, CalcMethod, WorkerEF, DBRType1, DIntake.Inh, MMIntake.Inh, FlagFAH3rdTrito16, FlagFAH16to70)
                                 End If
-
-                                Dim IInhRisk As InhRisk
 
                                 ' The result above, from the second file when POSTFILECAN is set,
                                 ' sets InhRisk and the MMDose used by breast milk below.
-                                IInhRisk = InIInhRisk
                                 InhRisk = IInhRisk.Cancer
 
                                 MMInhDose = IInhRisk.MMCancerDose
                                 MMDose = IInhRisk.MMCancerDose
-                            Else
-
                             End If
 
 
                             If FlagSoil = True Then
                                 Dim ISoilRisk As SoilRisk
 
-                                ISoilRisk = SoilCalc(FlagTier2, valconcCan, Val(rectArrayPol(i + 2, 4)), RecType, CalcMethod, Val(WorkerEF), Val(SoilMixingRate), Val(Deposition), DIntake.Soil, MMIntake.Soil, Val(rectArrayPol(i + 2, 74)), Val(rectArrayPol(i + 2, 75)))
+                                ISoilRisk = SoilCalc(FlagTier2, plotConc, Val(rectArrayPol(i + 2, 4)), RecType, CalcMethod, WorkerEF, SoilMixingRate, Deposition, DIntake.Soil, MMIntake.Soil, Val(rectArrayPol(i + 2, 74)), Val(rectArrayPol(i + 2, 75)))
                                 SoilRisk = ISoilRisk.Cancer
 
                                 MMSoilDose = ISoilRisk.MMCancerDose
@@ -687,19 +679,17 @@ Partial Module Main
                             If FlagDermal = True Then
                                 Dim IDermalRisk As DermalRisk
 
-                                IDermalRisk = DermalCalc(FlagTier2, valconcCan, Val(rectArrayPol(i + 2, 4)), RecType, CalcMethod, SoilMixingRate, Deposition, DIntake.Derm, MMIntake.Derm, Val(rectArrayPol(i + 2, 74)), Val(rectArrayPol(i + 2, 78)), DermalClimate)
+                                IDermalRisk = DermalCalc(FlagTier2, plotConc, Val(rectArrayPol(i + 2, 4)), RecType, CalcMethod, SoilMixingRate, Deposition, DIntake.Derm, MMIntake.Derm, Val(rectArrayPol(i + 2, 74)), Val(rectArrayPol(i + 2, 78)), DermalClimate)
                                 DermalRisk = IDermalRisk.Cancer
 
                                 MMDermDose = IDermalRisk.MMCancerDose
-                            Else
-
                             End If
 
 
                             If FlagWater = True Then
                                 Dim IWaterRisk As WaterRisk
 
-                                IWaterRisk = WaterCalc(FlagTier2, valPathway2, Val(rectArrayPol(i + 2, 4)), RecType, CalcMethod, WorkerEF, Deposition, DIntake.Water, MMIntake.Water, HWaterSA, HWaterVolume, HWaterVolYear, HWaterFraction)
+                                IWaterRisk = WaterCalc(FlagTier2, WaterConc, Val(rectArrayPol(i + 2, 4)), RecType, CalcMethod, WorkerEF, Deposition, DIntake.Water, MMIntake.Water, HWaterSA, HWaterVolume, HWaterVolYear, HWaterFraction)
                                 WaterRisk = IWaterRisk.Cancer
 
                                 MMWaterDose = IWaterRisk.MMCancerDose
@@ -709,7 +699,7 @@ Partial Module Main
                             If FlagFish = True Then
                                 Dim IFishRisk As FishRisk
 
-                                IFishRisk = FishCalc(FlagTier2, valPathway3, Val(rectArrayPol(i + 2, 4)), RecType, CalcMethod, WorkerEF, Deposition, DIntake.Fish, MMIntake.Fish, FWaterSA, FWaterVolume, FWaterVolYear, FWaterFraction, Val(rectArrayPol(i + 2, 76)))
+                                IFishRisk = FishCalc(FlagTier2, FishConc, Val(rectArrayPol(i + 2, 4)), RecType, CalcMethod, WorkerEF, Deposition, DIntake.Fish, MMIntake.Fish, FWaterSA, FWaterVolume, FWaterVolYear, FWaterFraction, Val(rectArrayPol(i + 2, 76)))
                                 FishRisk = IFishRisk.Cancer
 
                                 MMFishDose = IFishRisk.MMCancerDose
@@ -722,10 +712,10 @@ Partial Module Main
                                 Dim ICRootRisk As RootRisk
                                 Dim ICProtectedRisk As ProtectedRisk
 
-                                ICExposedRisk = ExposedCalc(FlagTier2, valconcCan, Val(rectArrayPol(i + 2, 4)), RecType, CalcMethod, WorkerEF, 0.15, Deposition, DIntake.Crop, MMIntake.Crop, Val(rectArrayPol(i + 2, 74)), Val(rectArrayPol(i + 2, 75)), Val(rectArrayPol(i + 2, 66)), HExposed)
-                                ICLeafyRisk = LeafyCalc(FlagTier2, valconcCan, Val(rectArrayPol(i + 2, 4)), RecType, CalcMethod, WorkerEF, 0.15, Deposition, DIntake.Crop, MMIntake.Crop, Val(rectArrayPol(i + 2, 74)), Val(rectArrayPol(i + 2, 75)), Val(rectArrayPol(i + 2, 65)), HLeafy)
-                                ICRootRisk = RootCalc(FlagTier2, valconcCan, Val(rectArrayPol(i + 2, 4)), RecType, CalcMethod, WorkerEF, 0.15, Deposition, DIntake.Crop, MMIntake.Crop, Val(rectArrayPol(i + 2, 74)), Val(rectArrayPol(i + 2, 75)), Val(rectArrayPol(i + 2, 68)), HRoot)
-                                ICProtectedRisk = ProtectedCalc(FlagTier2, valconcCan, Val(rectArrayPol(i + 2, 4)), RecType, CalcMethod, WorkerEF, 0.15, Deposition, DIntake.Crop, MMIntake.Crop, Val(rectArrayPol(i + 2, 74)), Val(rectArrayPol(i + 2, 75)), Val(rectArrayPol(i + 2, 67)), HProtected)
+                                ICExposedRisk = ExposedCalc(FlagTier2, plotConc, Val(rectArrayPol(i + 2, 4)), RecType, CalcMethod, WorkerEF, 0.15, Deposition, DIntake.Crop, MMIntake.Crop, Val(rectArrayPol(i + 2, 74)), Val(rectArrayPol(i + 2, 75)), Val(rectArrayPol(i + 2, 66)), HExposed)
+                                ICLeafyRisk = LeafyCalc(FlagTier2, plotConc, Val(rectArrayPol(i + 2, 4)), RecType, CalcMethod, WorkerEF, 0.15, Deposition, DIntake.Crop, MMIntake.Crop, Val(rectArrayPol(i + 2, 74)), Val(rectArrayPol(i + 2, 75)), Val(rectArrayPol(i + 2, 65)), HLeafy)
+                                ICRootRisk = RootCalc(FlagTier2, plotConc, Val(rectArrayPol(i + 2, 4)), RecType, CalcMethod, WorkerEF, 0.15, Deposition, DIntake.Crop, MMIntake.Crop, Val(rectArrayPol(i + 2, 74)), Val(rectArrayPol(i + 2, 75)), Val(rectArrayPol(i + 2, 68)), HRoot)
+                                ICProtectedRisk = ProtectedCalc(FlagTier2, plotConc, Val(rectArrayPol(i + 2, 4)), RecType, CalcMethod, WorkerEF, 0.15, Deposition, DIntake.Crop, MMIntake.Crop, Val(rectArrayPol(i + 2, 74)), Val(rectArrayPol(i + 2, 75)), Val(rectArrayPol(i + 2, 67)), HProtected)
 
                                 CropRisk = ICExposedRisk.Cancer + ICLeafyRisk.Cancer + ICRootRisk.Cancer + ICProtectedRisk.Cancer
 
@@ -737,7 +727,7 @@ Partial Module Main
                             If FlagBeef = True Then
                                 Dim IBBeefRisk As BeefRisk
 
-                                IBBeefRisk = BeefCalc(FlagTier2, valPathway4, valPathway4, Val(rectArrayPol(i + 2, 4)), RecType, CalcMethod, WorkerEF, 0.15, Deposition, DIntake.Beef, MMIntake.Beef, Val(rectArrayPol(i + 2, 74)), Val(rectArrayPol(i + 2, 75)), BDWaterSA, BDWaterVolume, BDWaterVolYear, BWaterFraction, 0, BGrazingFraction, HBeef, Val(rectArrayPol(i + 2, 65)), Val(rectArrayPol(i + 2, 72)))
+                                IBBeefRisk = BeefCalc(FlagTier2, PastureConc, PastureConc, Val(rectArrayPol(i + 2, 4)), RecType, CalcMethod, WorkerEF, 0.15, Deposition, DIntake.Beef, MMIntake.Beef, Val(rectArrayPol(i + 2, 74)), Val(rectArrayPol(i + 2, 75)), BDWaterSA, BDWaterVolume, BDWaterVolYear, BWaterFraction, 0, BGrazingFraction, HBeef, Val(rectArrayPol(i + 2, 65)), Val(rectArrayPol(i + 2, 72)))
                                 BeefRisk = IBBeefRisk.Cancer
 
                                 MMBeefDose = IBBeefRisk.MMCancerDose
@@ -748,7 +738,7 @@ Partial Module Main
 
                                 Dim IDDairyRisk As DairyRisk
 
-                                IDDairyRisk = DairyCalc(FlagTier2, valPathway4, valPathway4, Val(rectArrayPol(i + 2, 4)), RecType, CalcMethod, WorkerEF, 0.15, Deposition, DIntake.Dairy, MMIntake.Dairy, Val(rectArrayPol(i + 2, 74)), Val(rectArrayPol(i + 2, 75)), BDWaterSA, BDWaterVolume, BDWaterVolYear, BWaterFraction, 0, DGrazingFraction, HDairy, Val(rectArrayPol(i + 2, 65)), Val(rectArrayPol(i + 2, 69)))
+                                IDDairyRisk = DairyCalc(FlagTier2, PastureConc, PastureConc, Val(rectArrayPol(i + 2, 4)), RecType, CalcMethod, WorkerEF, 0.15, Deposition, DIntake.Dairy, MMIntake.Dairy, Val(rectArrayPol(i + 2, 74)), Val(rectArrayPol(i + 2, 75)), BDWaterSA, BDWaterVolume, BDWaterVolYear, BWaterFraction, 0, DGrazingFraction, HDairy, Val(rectArrayPol(i + 2, 65)), Val(rectArrayPol(i + 2, 69)))
                                 DairyRisk = IDDairyRisk.Cancer
 
                                 MMDairyDose = IDDairyRisk.MMCancerDose
@@ -757,7 +747,7 @@ Partial Module Main
 
                             If FlagPig = True Then
                                 Dim IPPorkRisk As PorkRisk
-                                IPPorkRisk = PorkCalc(FlagTier2, valconcCan, valPathway2, Val(rectArrayPol(i + 2, 4)), RecType, CalcMethod, WorkerEF, 0.15, Deposition, DIntake.Pig, MMIntake.Pig, Val(rectArrayPol(i + 2, 74)), Val(rectArrayPol(i + 2, 75)), PCWaterSA, PCWaterVolume, PCWaterVolYear, PWaterFraction, PFOnsiteFeed, PFGround, HPork, Val(rectArrayPol(i + 2, 73)), Val(rectArrayPol(i + 2, 65)), Val(rectArrayPol(i + 2, 66)), Val(rectArrayPol(i + 2, 67)), Val(rectArrayPol(i + 2, 68)), PFLeafy, PFExposed, PFProtected, PFRoot)
+                                IPPorkRisk = PorkCalc(FlagTier2, plotConc, WaterConc, Val(rectArrayPol(i + 2, 4)), RecType, CalcMethod, WorkerEF, 0.15, Deposition, DIntake.Pig, MMIntake.Pig, Val(rectArrayPol(i + 2, 74)), Val(rectArrayPol(i + 2, 75)), PCWaterSA, PCWaterVolume, PCWaterVolYear, PWaterFraction, PFOnsiteFeed, PFGround, HPork, Val(rectArrayPol(i + 2, 73)), Val(rectArrayPol(i + 2, 65)), Val(rectArrayPol(i + 2, 66)), Val(rectArrayPol(i + 2, 67)), Val(rectArrayPol(i + 2, 68)), PFLeafy, PFExposed, PFProtected, PFRoot)
                                 PigRisk = IPPorkRisk.Cancer
 
                                 MMPigDose = IPPorkRisk.MMCancerDose
@@ -765,7 +755,7 @@ Partial Module Main
 
                             If FlagChicken = True Then
                                 Dim IPPoultryRisk As PoultryRisk
-                                IPPoultryRisk = PoultryCalc(FlagTier2, valconcCan, valPathway2, Val(rectArrayPol(i + 2, 4)), RecType, CalcMethod, WorkerEF, 0.15, Deposition, DIntake.Chick, MMIntake.Chick, Val(rectArrayPol(i + 2, 74)), Val(rectArrayPol(i + 2, 75)), PCWaterSA, PCWaterVolume, PCWaterVolYear, CWaterFraction, CFOnsiteFeed, CFGround, HPoultry, Val(rectArrayPol(i + 2, 71)), Val(rectArrayPol(i + 2, 65)), Val(rectArrayPol(i + 2, 66)), Val(rectArrayPol(i + 2, 67)), Val(rectArrayPol(i + 2, 68)), PFLeafy, PFExposed, PFProtected, PFRoot)
+                                IPPoultryRisk = PoultryCalc(FlagTier2, plotConc, WaterConc, Val(rectArrayPol(i + 2, 4)), RecType, CalcMethod, WorkerEF, 0.15, Deposition, DIntake.Chick, MMIntake.Chick, Val(rectArrayPol(i + 2, 74)), Val(rectArrayPol(i + 2, 75)), PCWaterSA, PCWaterVolume, PCWaterVolYear, CWaterFraction, CFOnsiteFeed, CFGround, HPoultry, Val(rectArrayPol(i + 2, 71)), Val(rectArrayPol(i + 2, 65)), Val(rectArrayPol(i + 2, 66)), Val(rectArrayPol(i + 2, 67)), Val(rectArrayPol(i + 2, 68)), PFLeafy, PFExposed, PFProtected, PFRoot)
                                 ChickenRisk = IPPoultryRisk.Cancer
 
                                 MMChickenDose = IPPoultryRisk.MMCancerDose
@@ -773,7 +763,7 @@ Partial Module Main
 
                             If FlagEgg = True Then
                                 Dim IEEggsRisk As EggsRisk
-                                IEEggsRisk = EggsCalc(FlagTier2, valconcCan, valPathway2, Val(rectArrayPol(i + 2, 4)), RecType, CalcMethod, WorkerEF, 0.15, Deposition, DIntake.Egg, MMIntake.Egg, Val(rectArrayPol(i + 2, 74)), Val(rectArrayPol(i + 2, 75)), PCWaterSA, PCWaterVolume, PCWaterVolYear, EWaterFraction, EFOnsiteFeed, EFGround, HEggs, Val(rectArrayPol(i + 2, 70)), Val(rectArrayPol(i + 2, 65)), Val(rectArrayPol(i + 2, 66)), Val(rectArrayPol(i + 2, 67)), Val(rectArrayPol(i + 2, 68)), PFLeafy, PFExposed, PFProtected, PFRoot)
+                                IEEggsRisk = EggsCalc(FlagTier2, plotConc, WaterConc, Val(rectArrayPol(i + 2, 4)), RecType, CalcMethod, WorkerEF, 0.15, Deposition, DIntake.Egg, MMIntake.Egg, Val(rectArrayPol(i + 2, 74)), Val(rectArrayPol(i + 2, 75)), PCWaterSA, PCWaterVolume, PCWaterVolYear, EWaterFraction, EFOnsiteFeed, EFGround, HEggs, Val(rectArrayPol(i + 2, 70)), Val(rectArrayPol(i + 2, 65)), Val(rectArrayPol(i + 2, 66)), Val(rectArrayPol(i + 2, 67)), Val(rectArrayPol(i + 2, 68)), PFLeafy, PFExposed, PFProtected, PFRoot)
                                 EggRisk = IEEggsRisk.Cancer
 
                                 MMEggDose = IEEggsRisk.MMCancerDose
@@ -800,10 +790,10 @@ Partial Module Main
                         ' Scenario label. RMP replaces the method name, and the remaining parts
                         ' come from the scenario settings.
                         If DBRType1 = "RMP" Then
-                            RiskString = ExposureD & "YrCancerRMP" _
+                            ScenarioString = ExposureD & "YrCancerRMP" _
                                     & ScenarioInfo & ScenarioFAH & ScenarioUD
                         Else
-                            RiskString = ExposureD & "YrCancer" & CalcMethod _
+                            ScenarioString = ExposureD & "YrCancer" & CalcMethod _
                                     & ScenarioInfo & ScenarioFAH & ScenarioUD
                         End If
                         ' This is the sum of all twelve pathway risks. Disabled pathways
@@ -813,7 +803,7 @@ Partial Module Main
                         ' Fields follow the header order. DETAILS is always "*". The format gives
                         ' one to four decimals, for example 1.23456e-6 becomes "1.2346e-06" and
                         ' 5e-6 becomes "5.0e-06".
-                        tempGLC = tempGLC & Format(RiskSum, "0.0###e+00").ToString & str2 & RiskString _
+                        LineRecord = LineRecord & Format(RiskSum, "0.0###e+00").ToString & str2 & ScenarioString _
                             & str2 & "*" & str2 & Format(InhRisk, "0.0###e+00").ToString & str2 _
                             & Format(SoilRisk, "0.0###e+00").ToString & str2 & Format(DermalRisk, "0.0###e+00").ToString & str2 _
                             & Format(MMILKRisk, "0.0###e+00").ToString & str2 & Format(WaterRisk, "0.0###e+00").ToString & str2 _
@@ -826,17 +816,17 @@ Partial Module Main
                         ' number compared with u.
                         If RecInd = -1 Then
                             'All receptor selected
-                            KwStream.WriteLine(tempGLC)
+                            swCSV.WriteLine(LineRecord)
                         Else
                             'Individual receptor selected
-                            If RecInd = u Then KwStream.WriteLine(tempGLC)
+                            If RecInd = u Then swCSV.WriteLine(LineRecord)
                         End If
 
 
                         ' u - 1 must stay below TotalRec, or the assignment throws and the run
                         ' ends in the Catch.
                         RiskSumRow(u - 1, 0) = u.ToString
-                        RiskSumRow(u - 1, 1) = outstring
+                        RiskSumRow(u - 1, 1) = tempGroup
                         RiskSumRow(u - 1, 2) = tempnetid
                         RiskSumRow(u - 1, 3) = tempX.ToString
                         RiskSumRow(u - 1, 4) = tempY.ToString
@@ -847,7 +837,7 @@ Partial Module Main
 
                         ' The identity fields and the scenario are overwritten by each pollutant,
                         ' so the values from the last pollutant file remain.
-                        RiskSumRow(u - 1, 6) = RiskString
+                        RiskSumRow(u - 1, 6) = ScenarioString
                         RiskSumRow(u - 1, 7) += InhRisk
                         RiskSumRow(u - 1, 8) += SoilRisk
                         RiskSumRow(u - 1, 9) += DermalRisk
@@ -865,12 +855,12 @@ Partial Module Main
 
                 Loop
 
-                KrStream.Close()
-                KrStreamcan.Close()
+                srPlot.Close()
+                srCanPlot.Close()
 
             Next
-            ' The detail file is closed here, before KwStream is reused for the summary file.
-            KwStream.Close()
+            ' The detail file is closed here, before swCSV is reused for the summary file.
+            swCSV.Close()
 
             'Risk sum by rec file
 
@@ -881,30 +871,28 @@ Partial Module Main
 
             End If
 
-            KwStream = New IO.StreamWriter(FOut)
+            swCSV = New IO.StreamWriter(FOut)
             ' TAppend decides whether rows from earlier source runs are kept in the by-source
             ' file.
-            KwStream2 = New IO.StreamWriter(OutputPath & "\" & Title & "CancerRiskSumByRecBySrc.csv", TAppend)
+            swBySrc = New IO.StreamWriter(OutputPath & "\" & Title & "CancerRiskSumByRecBySrc.csv", TAppend)
 
-            str2 = ","
-            Dim datestring2 As String
-            datestring2 = "*HARP - HRACalc v" & version & " " & currdate & " - Cancer Risk - " & FileInputName
-            KwStream.WriteLine(datestring2)
-            datestring2 = "REC,GRP,NETID,X,Y,RISK_SUM,SCENARIO,INH_RISK,SOIL_RISK,DERMAL_RISK,MMILK_RISK,WATER_RISK,FISH_RISK,CROP_RISK,BEEF_RISK,DAIRY_RISK,PIG_RISK,CHICKEN_RISK,EGG_RISK"
-            KwStream.WriteLine(datestring2)
+            Header = "*HARP - HRACalc v" & version & " " & currdate & " - Cancer Risk - " & FileInputName
+            swCSV.WriteLine(Header)
+            Header = "REC,GRP,NETID,X,Y,RISK_SUM,SCENARIO,INH_RISK,SOIL_RISK,DERMAL_RISK,MMILK_RISK,WATER_RISK,FISH_RISK,CROP_RISK,BEEF_RISK,DAIRY_RISK,PIG_RISK,CHICKEN_RISK,EGG_RISK"
+            swCSV.WriteLine(Header)
 
 
             ' Headers go into the by-source file only when it starts fresh and a single source is
             ' being run. Appended runs add rows under the existing header.
             If TAppend = False Then
-                datestring = "*HARP - HRACalc v" & version & " " & currdate & " - Cancer Risk by Receptor and Source -" & FileInputName
+                Header = "*HARP - HRACalc v" & version & " " & currdate & " - Cancer Risk by Receptor and Source -" & FileInputName
                 If SrcName <> "All" Then
-                    KwStream2.WriteLine(datestring)
+                    swBySrc.WriteLine(Header)
                 End If
-                datestring = "SRC,REC,GRP,NETID,X,Y,RISK_SUM,SCENARIO,INH_RISK,SOIL_RISK,DERMAL_RISK,MMILK_RISK,WATER_RISK,FISH_RISK,CROP_RISK,BEEF_RISK,DAIRY_RISK,PIG_RISK,CHICKEN_RISK,EGG_RISK"
+                Header = "SRC,REC,GRP,NETID,X,Y,RISK_SUM,SCENARIO,INH_RISK,SOIL_RISK,DERMAL_RISK,MMILK_RISK,WATER_RISK,FISH_RISK,CROP_RISK,BEEF_RISK,DAIRY_RISK,PIG_RISK,CHICKEN_RISK,EGG_RISK"
 
                 If SrcName <> "All" Then
-                    KwStream2.WriteLine(datestring)
+                    swBySrc.WriteLine(Header)
                 End If
 
             End If
@@ -936,25 +924,25 @@ Partial Module Main
                 RiskSumRow(i, 0) = RiskSumRow(i, 0) & Format(RiskSumRow(i, 18), "0.0###e+00").ToString
 
                 If RecInd = -1 Then
-                    KwStream.WriteLine(RiskSumRow(i, 0))
+                    swCSV.WriteLine(RiskSumRow(i, 0))
                     If SrcName <> "All" Then
-                        KwStream2.WriteLine(SrcName & str2 & RiskSumRow(i, 0))
+                        swBySrc.WriteLine(SrcName & str2 & RiskSumRow(i, 0))
                     End If
                 Else
                     ' RecInd is 1-based, matching the u numbering used when the rows were filled.
                     If RecInd = i + 1 Then
-                        KwStream.WriteLine(RiskSumRow(i, 0))
+                        swCSV.WriteLine(RiskSumRow(i, 0))
                         If SrcName <> "All" Then
-                            KwStream2.WriteLine(SrcName & str2 & RiskSumRow(i, 0))
+                            swBySrc.WriteLine(SrcName & str2 & RiskSumRow(i, 0))
                         End If
                     End If
                 End If
 
             Next i
 
-            KwStream.Close()
+            swCSV.Close()
 
-            KwStream2.Close()
+            swBySrc.Close()
 
             sboutlog.AppendLine("Cancer risk breakdown by pollutant and receptor saved to: " & OutputPath & "\" & Title & "CancerRisk.csv")
             sboutlog.AppendLine("Cancer risk total by receptor saved to: " & OutputPath & "\" & Title & "CancerRiskSumByRec.csv")
@@ -970,8 +958,8 @@ Partial Module Main
             ' Parse errors, index errors and file errors all end up here with this same message.
             ' The files are closed so that the rows written so far reach the disk.
             sboutlog.AppendLine("Error reading cancer plotfile.  Check to make sure the selected file is a plotfile or one is specified.")
-            KwStream.Close()
-            KwStream2?.Close()
+            swCSV.Close()
+            swBySrc?.Close()
             Err1 = True
         End Try
 
