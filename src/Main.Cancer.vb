@@ -9,7 +9,7 @@ Partial Module Main
         ' These values live outside the row loop. Each enabled pathway overwrites its pair on
         ' every row. A disabled one keeps its initial 0, so it adds nothing to the sums or
         ' rankings.
-        Dim MMCancer0, MMCancerSoil, MMCancerDermal, MMCancerBeef, MMCancerProduce, MMCancerDairy, MMCancerEggs, MMCancerPoultry, MMCancerPork, MMCancerWater, MMCancerFish, CancerInhalationRisk, CancerSoilRisk, CancerDermalRisk, CancerMMilkRisk, CancerBeefRisk, CancerProduceRisk, CancerDairyRisk, CancerEggsRisk, CancerPoultryRisk, CancerPorkRisk, CancerWaterRisk, CancerFishRisk As Double
+        Dim MMCancerInhRank, MMCancerSoil, MMCancerDermal, MMCancerBeef, MMCancerProduce, MMCancerDairy, MMCancerEggs, MMCancerPoultry, MMCancerPork, MMCancerWater, MMCancerFish, CancerInhalationRisk, CancerSoilRisk, CancerDermalRisk, CancerMMilkRisk, CancerBeefRisk, CancerProduceRisk, CancerDairyRisk, CancerEggsRisk, CancerPoultryRisk, CancerPorkRisk, CancerWaterRisk, CancerFishRisk As Double
         Dim j As Integer = 0
         Dim HeadSeparator, Header, LineRecord As String
 
@@ -36,7 +36,6 @@ Partial Module Main
 
 
             Do Until TFP.EndOfData
-                LineRecord = ""
                 ' Fields 0 to 5 and 7 to 9 are read and field 6 is not. Every input row therefore
                 ' needs at least ten fields, or the indexing below throws.
                 Dim currentRow As String() = TFP.ReadFields()
@@ -50,7 +49,7 @@ Partial Module Main
                 ' of that row; for example, CONC 2.0 with a value of 0.5 there gives 1.0. Val
                 ' turns blank or non-numeric text into 0, so such a row reports zero risk.
                 Dim Inh_Air_Pol As Double = Val(currentRow(5)) * Val(rectArrayPol(j + 2, 77))
-                Dim beef_cattle_pasture_soil_Pol As Double = Val(currentRow(7)) * Val(rectArrayPol(j + 2, 77))
+                Dim Pasture_Conc_Pol As Double = Val(currentRow(7)) * Val(rectArrayPol(j + 2, 77))
                 Dim Fish_Conc_Pol As Double = Val(currentRow(8)) * Val(rectArrayPol(j + 2, 77))
                 Dim water_conc_Pol As Double = Val(currentRow(9)) * Val(rectArrayPol(j + 2, 77))
 
@@ -63,27 +62,25 @@ Partial Module Main
                         IntakePercentile = "Mean"
                     Case "Derived"
                         IntakePercentile = "HighEnd"
-                    Case Else
-
                 End Select
-                Dim En_Age_G As String
+                Dim InhDBRType As String
                 ' Only RMP with HighEnd keeps RMP. RMP with Derived or Mean falls to LongTerm24HR,
-                ' as does any unlisted DBRType1. Every inhalation pass uses En_Age_G, so the
+                ' as does any unlisted DBRType1. Every inhalation pass uses InhDBRType, so the
                 ' derived ranking and the reported risk come from the same rates.
                 If DBRType1 = "RMP" And CalcMethod = "Derived" Then
-                    En_Age_G = "LongTerm24HR"
+                    InhDBRType = "LongTerm24HR"
                 ElseIf DBRType1 = "RMP" And CalcMethod = "HighEnd" Then
-                    En_Age_G = "RMP"
+                    InhDBRType = "RMP"
                 ElseIf DBRType1 = "LongTerm24HR" Then
-                    En_Age_G = "LongTerm24HR"
+                    InhDBRType = "LongTerm24HR"
                 ElseIf DBRType1 = "SedentaryPassive8HR" Then
-                    En_Age_G = "SedentaryPassive8HR"
+                    InhDBRType = "SedentaryPassive8HR"
                 ElseIf DBRType1 = "Light8HR" Then
-                    En_Age_G = "Light8HR"
+                    InhDBRType = "Light8HR"
                 ElseIf DBRType1 = "Moderate8HR" Then
-                    En_Age_G = "Moderate8HR"
+                    InhDBRType = "Moderate8HR"
                 Else
-                    En_Age_G = "LongTerm24HR"
+                    InhDBRType = "LongTerm24HR"
                 End If
 
                 '***Inhalation
@@ -91,12 +88,12 @@ Partial Module Main
                     ' The two percentile arguments are equal here. The first sets this pathway's
                     ' own intake and the second sets the dose passed on to mother's milk; derived
                     ' mode later sets them apart.
-                    Dim Inhalation_Risk_Comp As InhRisk = InhalationCalc(FlagTier2, Inh_Air_Pol, GLCAdjFactor, Val(rectArrayPol(j + 2, 3)), RecType, CalcMethod, WorkerEF, En_Age_G, IntakePercentile, IntakePercentile, FlagFAH3rdTrito16, FlagFAH16to70)
+                    Dim Inhalation_Risk_Comp As InhRisk = InhalationCalc(FlagTier2, Inh_Air_Pol, GLCAdjFactor, Val(rectArrayPol(j + 2, 3)), RecType, CalcMethod, WorkerEF, InhDBRType, IntakePercentile, IntakePercentile, FlagFAH3rdTrito16, FlagFAH16to70)
 
                     CancerInhalationRisk = Inhalation_Risk_Comp.Cancer
-                    ' MMCancer0 and MMCancerInh hold the same dose here. MMCancer0 is used for
-                    ' ranking and MMCancerInh feeds mother's milk.
-                    MMCancer0 = Inhalation_Risk_Comp.MMCancerDose
+                    ' MMCancerInhRank and MMCancerInh hold the same dose here. MMCancerInhRank is
+                    ' used for ranking and MMCancerInh feeds mother's milk.
+                    MMCancerInhRank = Inhalation_Risk_Comp.MMCancerDose
 
                     MMCancerInh = Inhalation_Risk_Comp.MMCancerDose
 
@@ -159,7 +156,7 @@ Partial Module Main
                 If FlagBeef = True Then
                     ' Beef and dairy take the pasture concentration, not the air value used by the
                     ' pathways above.
-                    Dim Beef_Risk_Comp As BeefRisk = BeefCalc(FlagTier2, beef_cattle_pasture_soil_Pol, beef_cattle_pasture_soil_Pol, Val(rectArrayPol(j + 2, 4)), RecType, CalcMethod, WorkerEF, 0.15F, Deposition, IntakePercentile, IntakePercentile, Val(rectArrayPol(j + 2, 74)), Val(rectArrayPol(j + 2, 75)), BDWaterSA, BDWaterVolume, BDWaterVolYear, BWaterFraction, 0F, BGrazingFraction, HBeef, Val(rectArrayPol(j + 2, 65)), Val(rectArrayPol(j + 2, 72)))
+                    Dim Beef_Risk_Comp As BeefRisk = BeefCalc(FlagTier2, Pasture_Conc_Pol, Pasture_Conc_Pol, Val(rectArrayPol(j + 2, 4)), RecType, CalcMethod, WorkerEF, 0.15F, Deposition, IntakePercentile, IntakePercentile, Val(rectArrayPol(j + 2, 74)), Val(rectArrayPol(j + 2, 75)), BDWaterSA, BDWaterVolume, BDWaterVolYear, BWaterFraction, 0F, BGrazingFraction, HBeef, Val(rectArrayPol(j + 2, 65)), Val(rectArrayPol(j + 2, 72)))
 
                     CancerBeefRisk = Beef_Risk_Comp.Cancer
 
@@ -170,7 +167,7 @@ Partial Module Main
 
                 '***DAIRY
                 If FlagDairy = True Then
-                    Dim Dairy_Risk_Comp As DairyRisk = DairyCalc(FlagTier2, beef_cattle_pasture_soil_Pol, beef_cattle_pasture_soil_Pol, Val(rectArrayPol(j + 2, 4)), RecType, CalcMethod, WorkerEF, 0.15F, Deposition, IntakePercentile, IntakePercentile, Val(rectArrayPol(j + 2, 74)), Val(rectArrayPol(j + 2, 75)), BDWaterSA, BDWaterVolume, BDWaterVolYear, BWaterFraction, 0F, DGrazingFraction, HDairy, Val(rectArrayPol(j + 2, 65)), Val(rectArrayPol(j + 2, 69)))
+                    Dim Dairy_Risk_Comp As DairyRisk = DairyCalc(FlagTier2, Pasture_Conc_Pol, Pasture_Conc_Pol, Val(rectArrayPol(j + 2, 4)), RecType, CalcMethod, WorkerEF, 0.15F, Deposition, IntakePercentile, IntakePercentile, Val(rectArrayPol(j + 2, 74)), Val(rectArrayPol(j + 2, 75)), BDWaterSA, BDWaterVolume, BDWaterVolYear, BWaterFraction, 0F, DGrazingFraction, HDairy, Val(rectArrayPol(j + 2, 65)), Val(rectArrayPol(j + 2, 69)))
 
                     CancerDairyRisk = Dairy_Risk_Comp.Cancer
 
@@ -223,7 +220,7 @@ Partial Module Main
                     CancerMMilkRisk = MMotherCancerCalc(FlagTier2, Val(rectArrayPol(j + 2, 4)), CalcMethod, IntakePercentile, Val(rectArrayPol(j + 2, 94)), Val(rectArrayPol(j + 2, 95)), MMCancerInh, TotalFood)
                 End If
 
-                Dim Inh_p, IntakePercentile_p As String
+                Dim FirstDriverName, SecondDriverName As String
 
                 If CalcMethod = "Derived" Then
                     ' Both lists are keyed by the value and hold the pathway name. SortedList
@@ -248,10 +245,10 @@ Partial Module Main
                     ' skipped when mother's milk is off or its first-pass risk is zero, and then
                     ' every milk percentile stays Mean.
                     If FlagMMother = True And CancerMMilkRisk <> 0 Then
-                        ' MMCancer0 is the inhalation milk dose from pass one. The milk pass below
-                        ' refreshes only MMCancerInh, so this ranking always sees the first-pass
-                        ' value.
-                        If MMCancer0 <> 0 Then RankRiskList.Add(MMCancer0, "INHALATION")
+                        ' MMCancerInhRank is the inhalation milk dose from pass one. The milk pass
+                        ' below refreshes only MMCancerInh, so this ranking always sees the
+                        ' first-pass value.
+                        If MMCancerInhRank <> 0 Then RankRiskList.Add(MMCancerInhRank, "INHALATION")
                         If MMCancerSoil <> 0 Then RankRiskList.Add(MMCancerSoil, "SOIL")
                         If MMCancerDermal <> 0 Then RankRiskList.Add(MMCancerDermal, "DERMAL")
                         If MMCancerWater <> 0 Then RankRiskList.Add(MMCancerWater, "WATER")
@@ -298,7 +295,7 @@ Partial Module Main
                         ' here; the pathway's own Cancer result is discarded.
                         If FlagInh = True Then
 
-                            Dim Inhalation_Risk_Comp As InhRisk = InhalationCalc(FlagTier2, Inh_Air_Pol, GLCAdjFactor, Val(rectArrayPol(j + 2, 3)), RecType, CalcMethod, WorkerEF, En_Age_G, IntakePercentile, MMDriver.Inh, FlagFAH3rdTrito16, FlagFAH16to70)
+                            Dim Inhalation_Risk_Comp As InhRisk = InhalationCalc(FlagTier2, Inh_Air_Pol, GLCAdjFactor, Val(rectArrayPol(j + 2, 3)), RecType, CalcMethod, WorkerEF, InhDBRType, IntakePercentile, MMDriver.Inh, FlagFAH3rdTrito16, FlagFAH16to70)
                             MMCancerInh = Inhalation_Risk_Comp.MMCancerDose
                         End If
 
@@ -331,11 +328,11 @@ Partial Module Main
                         End If
                         '***BEEF
                         If FlagBeef = True Then
-                            MMCancerBeef = BeefCalc(FlagTier2, beef_cattle_pasture_soil_Pol, beef_cattle_pasture_soil_Pol, Val(rectArrayPol(j + 2, 4)), RecType, CalcMethod, WorkerEF, 0.15F, Deposition, IntakePercentile, MMDriver.Beef, Val(rectArrayPol(j + 2, 74)), Val(rectArrayPol(j + 2, 75)), BDWaterSA, BDWaterVolume, BDWaterVolYear, BWaterFraction, 0F, BGrazingFraction, HBeef, Val(rectArrayPol(j + 2, 65)), Val(rectArrayPol(j + 2, 72))).MMCancerDose
+                            MMCancerBeef = BeefCalc(FlagTier2, Pasture_Conc_Pol, Pasture_Conc_Pol, Val(rectArrayPol(j + 2, 4)), RecType, CalcMethod, WorkerEF, 0.15F, Deposition, IntakePercentile, MMDriver.Beef, Val(rectArrayPol(j + 2, 74)), Val(rectArrayPol(j + 2, 75)), BDWaterSA, BDWaterVolume, BDWaterVolYear, BWaterFraction, 0F, BGrazingFraction, HBeef, Val(rectArrayPol(j + 2, 65)), Val(rectArrayPol(j + 2, 72))).MMCancerDose
                         End If
                         '***DAIRY
                         If FlagDairy = True Then
-                            MMCancerDairy = DairyCalc(FlagTier2, beef_cattle_pasture_soil_Pol, beef_cattle_pasture_soil_Pol, Val(rectArrayPol(j + 2, 4)), RecType, CalcMethod, WorkerEF, 0.15F, Deposition, IntakePercentile, MMDriver.Dairy, Val(rectArrayPol(j + 2, 74)), Val(rectArrayPol(j + 2, 75)), BDWaterSA, BDWaterVolume, BDWaterVolYear, BWaterFraction, 0F, DGrazingFraction, HDairy, Val(rectArrayPol(j + 2, 65)), Val(rectArrayPol(j + 2, 69))).MMCancerDose
+                            MMCancerDairy = DairyCalc(FlagTier2, Pasture_Conc_Pol, Pasture_Conc_Pol, Val(rectArrayPol(j + 2, 4)), RecType, CalcMethod, WorkerEF, 0.15F, Deposition, IntakePercentile, MMDriver.Dairy, Val(rectArrayPol(j + 2, 74)), Val(rectArrayPol(j + 2, 75)), BDWaterSA, BDWaterVolume, BDWaterVolYear, BWaterFraction, 0F, DGrazingFraction, HDairy, Val(rectArrayPol(j + 2, 65)), Val(rectArrayPol(j + 2, 69))).MMCancerDose
                         End If
                         '***PIG
                         If FlagPig = True Then
@@ -389,10 +386,10 @@ Partial Module Main
                     If DriverCount <> 0 Then firstDriver = DriverRiskList.GetByIndex(DriverCount - 1).ToString()
                     If DriverCount > 1 Then secondDriver = DriverRiskList.GetByIndex(DriverCount - 2).ToString()
 
-                    ' Inh_p and IntakePercentile_p carry the two driver names into the 1ST_DRIVER
-                    ' and 2ND_DRIVER columns. An empty name writes an empty field.
-                    Inh_p = firstDriver
-                    IntakePercentile_p = secondDriver
+                    ' FirstDriverName and SecondDriverName carry the two driver names into the
+                    ' 1ST_DRIVER and 2ND_DRIVER columns. An empty name writes an empty field.
+                    FirstDriverName = firstDriver
+                    SecondDriverName = secondDriver
 
                     Driver.Inh = "Mean"
                     Driver.Soil = "Mean"
@@ -423,18 +420,18 @@ Partial Module Main
                     '***Inhalation
                     If FlagInh = True Then
 
-                        Dim Inhalation_Risk_Comp As InhRisk = InhalationCalc(FlagTier2, Inh_Air_Pol, GLCAdjFactor, Val(rectArrayPol(j + 2, 3)), RecType, CalcMethod, WorkerEF, En_Age_G, Driver.Inh, MMDriver.Inh, FlagFAH3rdTrito16, FlagFAH16to70)
+                        Dim Inhalation_Risk_Comp As InhRisk = InhalationCalc(FlagTier2, Inh_Air_Pol, GLCAdjFactor, Val(rectArrayPol(j + 2, 3)), RecType, CalcMethod, WorkerEF, InhDBRType, Driver.Inh, MMDriver.Inh, FlagFAH3rdTrito16, FlagFAH16to70)
 
                         CancerInhalationRisk = Inhalation_Risk_Comp.Cancer
 
-                        MMCancer0 = Inhalation_Risk_Comp.MMCancerDose
+                        MMCancerInhRank = Inhalation_Risk_Comp.MMCancerDose
                         MMCancerInh = Inhalation_Risk_Comp.MMCancerDose
 
                     End If
 
                     '***SOIL
                     If FlagSoil = True Then
-                        Dim Soil_Risk_Comp As SoilRisk = SoilCalc(FlagTier2, Inh_Air_Pol, Val(rectArrayPol(j + 2, 4)), RecType, CalcMethod, Val(WorkerEF), Val(SoilMixingRate), Val(Deposition), Driver.Soil, MMDriver.Soil, Val(rectArrayPol(j + 2, 74)), Val(rectArrayPol(j + 2, 75)))
+                        Dim Soil_Risk_Comp As SoilRisk = SoilCalc(FlagTier2, Inh_Air_Pol, Val(rectArrayPol(j + 2, 4)), RecType, CalcMethod, WorkerEF, SoilMixingRate, Deposition, Driver.Soil, MMDriver.Soil, Val(rectArrayPol(j + 2, 74)), Val(rectArrayPol(j + 2, 75)))
 
                         CancerSoilRisk = Soil_Risk_Comp.Cancer
 
@@ -479,7 +476,7 @@ Partial Module Main
 
                     '*** BEEF
                     If FlagBeef = True Then
-                        Dim Beef_Risk_Comp As BeefRisk = BeefCalc(FlagTier2, beef_cattle_pasture_soil_Pol, beef_cattle_pasture_soil_Pol, Val(rectArrayPol(j + 2, 4)), RecType, CalcMethod, WorkerEF, 0.15F, Deposition, Driver.Beef, MMDriver.Beef, Val(rectArrayPol(j + 2, 74)), Val(rectArrayPol(j + 2, 75)), BDWaterSA, BDWaterVolume, BDWaterVolYear, BWaterFraction, 0F, BGrazingFraction, HBeef, Val(rectArrayPol(j + 2, 65)), Val(rectArrayPol(j + 2, 72)))
+                        Dim Beef_Risk_Comp As BeefRisk = BeefCalc(FlagTier2, Pasture_Conc_Pol, Pasture_Conc_Pol, Val(rectArrayPol(j + 2, 4)), RecType, CalcMethod, WorkerEF, 0.15F, Deposition, Driver.Beef, MMDriver.Beef, Val(rectArrayPol(j + 2, 74)), Val(rectArrayPol(j + 2, 75)), BDWaterSA, BDWaterVolume, BDWaterVolYear, BWaterFraction, 0F, BGrazingFraction, HBeef, Val(rectArrayPol(j + 2, 65)), Val(rectArrayPol(j + 2, 72)))
 
                         CancerBeefRisk = Beef_Risk_Comp.Cancer
 
@@ -489,7 +486,7 @@ Partial Module Main
 
                     '*** DAIRY
                     If FlagDairy = True Then
-                        Dim Dairy_Risk_Comp As DairyRisk = DairyCalc(FlagTier2, beef_cattle_pasture_soil_Pol, beef_cattle_pasture_soil_Pol, Val(rectArrayPol(j + 2, 4)), RecType, CalcMethod, WorkerEF, 0.15F, Deposition, Driver.Dairy, MMDriver.Dairy, Val(rectArrayPol(j + 2, 74)), Val(rectArrayPol(j + 2, 75)), BDWaterSA, BDWaterVolume, BDWaterVolYear, BWaterFraction, 0F, DGrazingFraction, HDairy, Val(rectArrayPol(j + 2, 65)), Val(rectArrayPol(j + 2, 69)))
+                        Dim Dairy_Risk_Comp As DairyRisk = DairyCalc(FlagTier2, Pasture_Conc_Pol, Pasture_Conc_Pol, Val(rectArrayPol(j + 2, 4)), RecType, CalcMethod, WorkerEF, 0.15F, Deposition, Driver.Dairy, MMDriver.Dairy, Val(rectArrayPol(j + 2, 74)), Val(rectArrayPol(j + 2, 75)), BDWaterSA, BDWaterVolume, BDWaterVolYear, BWaterFraction, 0F, DGrazingFraction, HDairy, Val(rectArrayPol(j + 2, 65)), Val(rectArrayPol(j + 2, 69)))
 
                         CancerDairyRisk = Dairy_Risk_Comp.Cancer
 
@@ -536,8 +533,8 @@ Partial Module Main
 
                 Else
                     ' Outside derived mode no ranking happens, and the driver columns read NA.
-                    Inh_p = "NA"
-                    IntakePercentile_p = "NA"
+                    FirstDriverName = "NA"
+                    SecondDriverName = "NA"
 
                 End If
 
@@ -570,8 +567,8 @@ Partial Module Main
                 Format(CancerPorkRisk, "0.0###e+00").ToString() & HeadSeparator &
                 Format(CancerPoultryRisk, "0.0###e+00").ToString() & HeadSeparator &
                 Format(CancerEggsRisk, "0.0###e+00").ToString() & HeadSeparator &
-                Inh_p & HeadSeparator & IntakePercentile_p & HeadSeparator &
-                Format(beef_cattle_pasture_soil_Pol, "0.0###e+00").ToString() & HeadSeparator &
+                FirstDriverName & HeadSeparator & SecondDriverName & HeadSeparator &
+                Format(Pasture_Conc_Pol, "0.0###e+00").ToString() & HeadSeparator &
                 Format(Fish_Conc_Pol, "0.0###e+00").ToString() & HeadSeparator &
                 Format(water_conc_Pol, "0.0###e+00").ToString()
                 '*** Write to file ****
