@@ -10,7 +10,7 @@ Partial Module Main
 #Region "NonCancerChronic8HrCalculateRisk"
     ''' <summary>
     ''' Writes one CSV row per GLC record, giving each flagged target organ its scaled,
-    ''' POI-normalised and adjusted concentration. Rows keep the order of the GLC file, and the
+    ''' REL-normalised and adjusted concentration. Rows keep the order of the GLC file, and the
     ''' header must list the organs in the same order as the row text.
     ''' </summary>
     Public Sub NCChronic8HrCalculateRisk()
@@ -18,23 +18,23 @@ Partial Module Main
         Dim i As Integer
         Dim strTemp As String
         Dim strtemp2 As String
-        Dim SRfile As System.IO.StreamWriter
+        Dim SWFile As System.IO.StreamWriter
         Dim delim As String
 
 
         i = 0
 
         ' Opening this path replaces any earlier file of the same name.
-        SRfile = New System.IO.StreamWriter(OutputPath & "\" & Title & "NCChronic8HrRisk.csv")
+        SWFile = New System.IO.StreamWriter(OutputPath & "\" & Title & "NCChronic8HrRisk.csv")
 
         'set the file delimiter
         delim = ","
 
         strtemp2 = "*HARP - HRACalc v" & version & " " & currdate & " - 8-Hour Chronic Risk -" & FileInputName
 
-        SRfile.WriteLine(strtemp2)
+        SWFile.WriteLine(strtemp2)
         strtemp2 = "INDEX,GRP1,GRP2,POLID,POLABBREV,CONC,SCENARIO,CV,CNS,IMMUN,KIDNEY,GILV,REPRO/DEVEL,RESP,SKIN,EYE,BONE/TEETH,ENDO,BLOOD,ODOR,GENERAL"
-        SRfile.WriteLine(strtemp2)
+        SWFile.WriteLine(strtemp2)
 
         'start reading the GLC file
         Dim glcfile As FileIO.TextFieldParser
@@ -45,7 +45,7 @@ Partial Module Main
             glcfile.Delimiters = New String() {","}
 
             Dim glcdata As String()
-            Dim storevalue As Single
+            Dim REL8Hr As Single
             Dim ScenarioLong As String
             Dim ScaledConc As Double
 
@@ -144,55 +144,55 @@ Partial Module Main
                 OffSitesTOHC.ODOR = 0
                 OffSitesTOHC.GENERAL = 0
 
-                'get the POI value
-                storevalue = Val(rectArrayPol(i + 2, 79))
+                'get the 8-hour REL
+                REL8Hr = Val(rectArrayPol(i + 2, 79))
 
                 'store the toh scaled concentration
                 If OffSites.CV = True Then
                     ' Example: a concentration of 2.0 with a ratio of 0.5 gives 1.0. Dividing by a
-                    ' POI of 4 and multiplying by a factor of 1.2 gives 0.3, which is written as
+                    ' REL of 4 and multiplying by a factor of 1.2 gives 0.3, which is written as
                     ' 3.0e-01.
-                    OffSitesTOHC.CV = (ScaledConc / storevalue) * GLCAdjFactor
+                    OffSitesTOHC.CV = (ScaledConc / REL8Hr) * GLCAdjFactor
                 End If
 
                 If OffSites.CNS = True Then
-                    OffSitesTOHC.CNS = (ScaledConc / storevalue) * GLCAdjFactor
+                    OffSitesTOHC.CNS = (ScaledConc / REL8Hr) * GLCAdjFactor
                 End If
                 If OffSites.IMMUN = True Then
-                    OffSitesTOHC.IMMUN = (ScaledConc / storevalue) * GLCAdjFactor
+                    OffSitesTOHC.IMMUN = (ScaledConc / REL8Hr) * GLCAdjFactor
                 End If
                 If OffSites.KIDNEY = True Then
-                    OffSitesTOHC.KIDNEY = (ScaledConc / storevalue) * GLCAdjFactor
+                    OffSitesTOHC.KIDNEY = (ScaledConc / REL8Hr) * GLCAdjFactor
                 End If
                 If OffSites.GILV = True Then
-                    OffSitesTOHC.GILV = (ScaledConc / storevalue) * GLCAdjFactor
+                    OffSitesTOHC.GILV = (ScaledConc / REL8Hr) * GLCAdjFactor
                 End If
                 If OffSites.REPRODEVEL = True Then
-                    OffSitesTOHC.REPRODEVEL = (ScaledConc / storevalue) * GLCAdjFactor
+                    OffSitesTOHC.REPRODEVEL = (ScaledConc / REL8Hr) * GLCAdjFactor
                 End If
                 If OffSites.RESP = True Then
-                    OffSitesTOHC.RESP = (ScaledConc / storevalue) * GLCAdjFactor
+                    OffSitesTOHC.RESP = (ScaledConc / REL8Hr) * GLCAdjFactor
                 End If
                 If OffSites.SKIN = True Then
-                    OffSitesTOHC.SKIN = (ScaledConc / storevalue) * GLCAdjFactor
+                    OffSitesTOHC.SKIN = (ScaledConc / REL8Hr) * GLCAdjFactor
                 End If
                 If OffSites.EYE = True Then
-                    OffSitesTOHC.EYE = (ScaledConc / storevalue) * GLCAdjFactor
+                    OffSitesTOHC.EYE = (ScaledConc / REL8Hr) * GLCAdjFactor
                 End If
                 If OffSites.BONETEETH = True Then
-                    OffSitesTOHC.BONETEETH = (ScaledConc / storevalue) * GLCAdjFactor
+                    OffSitesTOHC.BONETEETH = (ScaledConc / REL8Hr) * GLCAdjFactor
                 End If
                 If OffSites.ENDO = True Then
-                    OffSitesTOHC.ENDO = (ScaledConc / storevalue) * GLCAdjFactor
+                    OffSitesTOHC.ENDO = (ScaledConc / REL8Hr) * GLCAdjFactor
                 End If
                 If OffSites.BLOOD = True Then
-                    OffSitesTOHC.BLOOD = (ScaledConc / storevalue) * GLCAdjFactor
+                    OffSitesTOHC.BLOOD = (ScaledConc / REL8Hr) * GLCAdjFactor
                 End If
                 If OffSites.ODOR = True Then
-                    OffSitesTOHC.ODOR = (ScaledConc / storevalue) * GLCAdjFactor
+                    OffSitesTOHC.ODOR = (ScaledConc / REL8Hr) * GLCAdjFactor
                 End If
                 If OffSites.GENERAL = True Then
-                    OffSitesTOHC.GENERAL = (ScaledConc / storevalue) * GLCAdjFactor
+                    OffSitesTOHC.GENERAL = (ScaledConc / REL8Hr) * GLCAdjFactor
                 End If
 
 
@@ -205,7 +205,7 @@ Partial Module Main
                 strTemp = strTemp & Format(OffSitesTOHC.ENDO, "0.0###e+00").ToString & delim & Format(OffSitesTOHC.BLOOD, "0.0###e+00").ToString & delim & Format(OffSitesTOHC.ODOR, "0.0###e+00").ToString & delim & Format(OffSitesTOHC.GENERAL, "0.0###e+00").ToString
 
 
-                SRfile.WriteLine(strTemp)
+                SWFile.WriteLine(strTemp)
                 ' GLC row i is matched by position to rectArrayPol row i + 2, so both lists must
                 ' hold the pollutants in the same order. A GLC file with more rows than
                 ' rectArrayPol has, minus two, raises an index error.
@@ -216,7 +216,7 @@ Partial Module Main
         End Using
         ' The log line below repeats this file path, so any change to the name must be made in
         ' both places. sboutlog must already exist.
-        SRfile.Close()
+        SWFile.Close()
 
         'output results to the log and the command window
         sboutlog.AppendLine("Chronic 8-hr risk saved to: " & OutputPath & "\" & Title & "NCChronic8HrRisk.csv")

@@ -45,7 +45,7 @@ Public Sub NCChronic8HrCalculateRiskAERMOD()
           For I = 0 To (xmlPollutantNum(0).InnerText - 1)
 
             Dim fileid As Integer = 0
-            'if postfile8 then chr is = 2 else chr is = 0
+            'if postfile8 then fileid is = 2 else fileid is = 0
             If POSTFILE8 = True Then
                 fileid = 2
             Else
@@ -58,26 +58,25 @@ Public Sub NCChronic8HrCalculateRiskAERMOD()
                 While sr.Peek >= 0
 
                     csvout = "" 'set up blank string
-                    Dim ckStr As String = sr.ReadLine()
+                    Dim PlotLine As String = sr.ReadLine()
                     ' Each "*" header line restarts the receptor count, so b is the receptor's
                     ' position after the header. Rows are matched across pollutant files by this
                     ' position only, not by coordinates, so every plot file must list receptors in
                     ' the same order.
-                    If Left(ckStr, 1) = "*" Then
+                    If Left(PlotLine, 1) = "*" Then
                         b = 0
                     End If
-                    Dim ErrStr1 As String = Left(ckStr, 1)
-                    If ErrStr1 <> "*" Then
+                    If Left(PlotLine, 1) <> "*" Then
                         b = b + 1
                         ' Fixed-width plot file record with 1-based Mid positions: X 1-14, Y
                         ' 15-28, concentration 29-42, NETID 80-87, elevation field 100-107. A
                         ' blank or non-numeric field makes CDbl throw, which the outer Catch
                         ' reports as a plotfile error.
-                        Dim conc As Double = CDbl(Mid(ckStr, 29, 14))   'concentration  
-                        Dim ANETID As String = RTrim(Mid(ckStr, 80, 8))
-                        Dim Ax As Double = CDbl(Left(ckStr, 14))       'xcoord
-                        Dim Ay As Double = CDbl(Mid(ckStr, 15, 14))       'ycoord
-                        Dim AZELEV As String = RTrim(Mid(ckStr, 100, 8))
+                        Dim conc As Double = CDbl(Mid(PlotLine, 29, 14))   'concentration  
+                        Dim ANETID As String = RTrim(Mid(PlotLine, 80, 8))
+                        Dim Ax As Double = CDbl(Left(PlotLine, 14))       'xcoord
+                        Dim Ay As Double = CDbl(Mid(PlotLine, 15, 14))       'ycoord
+                        Dim AZELEV As String = RTrim(Mid(PlotLine, 100, 8))
                         csvout = b.ToString & delimStr & ANETID & delimStr _
                     & AZELEV & delimStr & Ax.ToString & delimStr _
                     & Ay.ToString & delimStr & conc.ToString & delimStr _
@@ -143,28 +142,28 @@ Public Sub NCChronic8HrCalculateRiskAERMOD()
 
                         ' Column 79 holds the divisor for every endpoint. Val gives 0 for text it
                         ' cannot read, and Double division by zero gives Infinity or NaN rather
-                        ' than an exception. Example: conc 2.0, myVal 0.5, GLCAdjFactor 1 gives
+                        ' than an exception. Example: conc 2.0, REL8Hr 0.5, GLCAdjFactor 1 gives
                         ' 4.0, written as 4.0e+00.
-                        Dim myVal As Single = CSng(Val(rectArrayPol(I + 2, 79)))
+                        Dim REL8Hr As Single = CSng(Val(rectArrayPol(I + 2, 79)))
 
-                        If HQ.CV Then risk.CV = conc / myVal * GLCAdjFactor
-                        If HQ.CNS Then risk.CNS = conc / myVal * GLCAdjFactor
-                        If HQ.IMMUN Then risk.IMMUN = conc / myVal * GLCAdjFactor
-                        If HQ.KIDNEY Then risk.KIDNEY = conc / myVal * GLCAdjFactor
-                        If HQ.GILV Then risk.GILV = conc / myVal * GLCAdjFactor
-                        If HQ.REPRODEVEL Then risk.REPRODEVEL = conc / myVal * GLCAdjFactor
-                        If HQ.RESP Then risk.RESP = conc / myVal * GLCAdjFactor
-                        If HQ.SKIN Then risk.SKIN = conc / myVal * GLCAdjFactor
-                        If HQ.EYE Then risk.EYE = conc / myVal * GLCAdjFactor
-                        If HQ.BONETEETH Then risk.BONETEETH = conc / myVal * GLCAdjFactor
-                        If HQ.ENDO Then risk.ENDO = conc / myVal * GLCAdjFactor
-                        If HQ.BLOOD Then risk.BLOOD = conc / myVal * GLCAdjFactor
-                        If HQ.ODOR Then risk.ODOR = conc / myVal * GLCAdjFactor
-                        If HQ.GENERAL Then risk.GENERAL = conc / myVal * GLCAdjFactor
+                        If HQ.CV Then risk.CV = conc / REL8Hr * GLCAdjFactor
+                        If HQ.CNS Then risk.CNS = conc / REL8Hr * GLCAdjFactor
+                        If HQ.IMMUN Then risk.IMMUN = conc / REL8Hr * GLCAdjFactor
+                        If HQ.KIDNEY Then risk.KIDNEY = conc / REL8Hr * GLCAdjFactor
+                        If HQ.GILV Then risk.GILV = conc / REL8Hr * GLCAdjFactor
+                        If HQ.REPRODEVEL Then risk.REPRODEVEL = conc / REL8Hr * GLCAdjFactor
+                        If HQ.RESP Then risk.RESP = conc / REL8Hr * GLCAdjFactor
+                        If HQ.SKIN Then risk.SKIN = conc / REL8Hr * GLCAdjFactor
+                        If HQ.EYE Then risk.EYE = conc / REL8Hr * GLCAdjFactor
+                        If HQ.BONETEETH Then risk.BONETEETH = conc / REL8Hr * GLCAdjFactor
+                        If HQ.ENDO Then risk.ENDO = conc / REL8Hr * GLCAdjFactor
+                        If HQ.BLOOD Then risk.BLOOD = conc / REL8Hr * GLCAdjFactor
+                        If HQ.ODOR Then risk.ODOR = conc / REL8Hr * GLCAdjFactor
+                        If HQ.GENERAL Then risk.GENERAL = conc / REL8Hr * GLCAdjFactor
 
                         'put equation values into array for writing
-                        Dim HIelements As String = "NonCancer8HrChronic" & ScenarioUD
-                        csvout = csvout & HIelements & delimStr
+                        Dim ScenarioLong As String = "NonCancer8HrChronic" & ScenarioUD
+                        csvout = csvout & ScenarioLong & delimStr
                         'CV,CNS,IMMUN,KIDNEY
                         csvout = csvout & Format(risk.CV, "0.0###e+00").ToString & delimStr _
                         & Format(risk.CNS, "0.0###e+00").ToString & delimStr _
@@ -198,7 +197,7 @@ Public Sub NCChronic8HrCalculateRiskAERMOD()
                         arrOut(b - 1, 2) = AZELEV
                         arrOut(b - 1, 3) = Ax.ToString
                         arrOut(b - 1, 4) = Ay.ToString
-                        arrOut(b - 1, 5) = HIelements
+                        arrOut(b - 1, 5) = ScenarioLong
                         arrOut(b - 1, 6) += risk.CV
                         arrOut(b - 1, 7) += risk.CNS
                         arrOut(b - 1, 8) += risk.IMMUN
