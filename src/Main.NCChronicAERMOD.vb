@@ -11,7 +11,7 @@ Partial Module Main
     ''' </summary>
     Public Sub NCChronicCalculateRiskAERMOD()
 
-        Dim mlcInhalation As Double
+        Dim mmInhDose As Double
         Dim mlcSoil As Double
         Dim mlcDermal As Double
         Dim mlcWater As Double
@@ -23,10 +23,10 @@ Partial Module Main
         Dim mlcPoultry As Double
         Dim mlcEggs As Double
         Dim mlcMMother As Double
-        Dim mlcMM As Double
+        Dim mmOralDose As Double
 
-        Dim gAARecept As Integer 'counter for receptors
-        Dim mlsDirSpecs As String
+        Dim mlRecNum As Integer 'counter for receptors
+        Dim mlsScenario As String
 
         Dim mlsTempStr As String
         Dim mlsLineStr As String
@@ -87,24 +87,24 @@ Partial Module Main
 
                 Dim sLine As String = srTemp.ReadLine()
 
-                Dim lps01 As String = Left(sLine, 1)
+                Dim firstChar As String = Left(sLine, 1)
                 ' A header line resets the counter, so the numbering restarts after each block of
                 ' * lines.
-                If lps01 = "*" Then
-                    gAARecept = 0   '1st record must start with * 
+                If firstChar = "*" Then
+                    mlRecNum = 0   '1st record must start with * 
                     'A file with an * in the beginning of the first record is record headers
                 End If
                 ' Any line that does not start with * is parsed as a record by fixed 1-based
                 ' columns: X in 1–14, Y in 15–28, concentration in 29–42, group in 80–87 and net
                 ' ID in 100–107. CDbl throws if a numeric field is blank or not a number, so a
                 ' blank line or a short line ends the run with an exception.
-                If lps01 <> "*" Then 'valid records
+                If firstChar <> "*" Then 'valid records
 
                     ' The receptor number is the record's position in this file, counted from 1,
                     ' not an ID read from the file. It indexes TotalMediChronic, so every
                     ' pollutant file must list the same receptors in the same order, and no file
                     ' may have more than TotalRec records.
-                    gAARecept = gAARecept + 1       'increment the record counter
+                    mlRecNum = mlRecNum + 1       'increment the record counter
                     ' Converted to stream reading commands
                     Dim AERMODconc As Double : AERMODconc = CDbl(Mid(sLine, 29, 14)) 'Concentration from AERMOD
                     Dim mlsGroupID As String : mlsGroupID = RTrim(Mid(sLine, 80, 8)) 'AERMOD group ID
@@ -123,7 +123,7 @@ Partial Module Main
                     ' REC is the record position, not an ID from the file. POLABBREV is wrapped in
                     ' double quotes so that a comma inside the abbreviation does not split the CSV
                     ' field.
-                    mlsLineStr = gAARecept.ToString & mlsTempStr _
+                    mlsLineStr = mlRecNum.ToString & mlsTempStr _
                         & mlsGroupID & mlsTempStr _
                         & mlsNetID & mlsTempStr _
                         & mlCenX.ToString & mlsTempStr _
@@ -138,12 +138,12 @@ Partial Module Main
                     ' and ppHI are explicitly cleared below. The health-effect flags are only ever
                     ' set to True, so without the reset a flag from an earlier pollutant would
                     ' stay on.
-                    Dim HIvalue As Single
+                    Dim ChronicREL As Single
                     Dim Noehx As Single
                     Dim hltppnc As TOHQinh 'total health effects for one pollutant
                     Dim hltpdnc As TOHQoral
                     Dim ppHI As TOHIs
-                    Dim FL As DIntakeP
+                    Dim DIntake As DIntakeP
                     Dim MM As MDIntakeP
                     Dim fDriver As String
                     Dim sDriver As String
@@ -238,38 +238,38 @@ Partial Module Main
                     ppHI.BLOOD = 0
                     ppHI.ODOR = 0
                     ppHI.GENERAL = 0
-                    ' HIvalue is divided into the inhalation concentration and Noehx into the oral
-                    ' doses. Val returns 0 for text that does not start with a number.
-                    HIvalue = Val(rectArrayPol(j + 2, 6))
+                    ' ChronicREL is divided into the inhalation concentration and Noehx into the
+                    ' oral doses. Val returns 0 for text that does not start with a number.
+                    ChronicREL = Val(rectArrayPol(j + 2, 6))
                     Noehx = Val(rectArrayPol(j + 2, 7))
 
                     ' FlagInh is forced to True, so inhalation always runs. The shared flag also
                     ' stays True for any later code that reads it.
                     FlagInh = True
                     If FlagInh Then 'Inhalation risk
-                        mlcInhalation = InhalationCalc(FlagTier2, AERMODconc, GLCAdjFactor,
+                        mmInhDose = InhalationCalc(FlagTier2, AERMODconc, GLCAdjFactor,
                                            Val(rectArrayPol(j + 2, 3)), RecType, CalcMethod,
                                            WorkerEF, DBRType1, IntakePercentile, IntakePercentile, FlagFAH3rdTrito16, FlagFAH16to70).MMChronicDose
                         ' The inhalation hazard quotient is the air concentration divided by the
-                        ' inhalation reference value in HIvalue. For example, a concentration of
-                        ' 0.5 with an HIvalue of 2 gives 0.25. Each flagged endpoint is assigned,
+                        ' inhalation reference value in ChronicREL. For example, a concentration
+                        ' of 0.5 with a ChronicREL of 2 gives 0.25. Each flagged endpoint is assigned,
                         ' not added to, so inhalation has to come before the oral pathways. A zero
-                        ' HIvalue makes floating-point division return Infinity, or NaN when the
+                        ' ChronicREL makes floating-point division return Infinity, or NaN when the
                         ' concentration is also zero; it does not raise an error.
-                        If hltppnc.CV Then ppHI.CV = AERMODconc / HIvalue
-                        If hltppnc.CNS Then ppHI.CNS = AERMODconc / HIvalue
-                        If hltppnc.IMMUN Then ppHI.IMMUN = AERMODconc / HIvalue
-                        If hltppnc.KIDNEY Then ppHI.KIDNEY = AERMODconc / HIvalue
-                        If hltppnc.GILV Then ppHI.GILV = AERMODconc / HIvalue
-                        If hltppnc.REPRODEVEL Then ppHI.REPRODEVEL = AERMODconc / HIvalue
-                        If hltppnc.RESP Then ppHI.RESP = AERMODconc / HIvalue
-                        If hltppnc.SKIN Then ppHI.SKIN = AERMODconc / HIvalue
-                        If hltppnc.EYE Then ppHI.EYE = AERMODconc / HIvalue
-                        If hltppnc.BONETEETH Then ppHI.BONETEETH = AERMODconc / HIvalue
-                        If hltppnc.ENDO Then ppHI.ENDO = AERMODconc / HIvalue
-                        If hltppnc.BLOOD Then ppHI.BLOOD = AERMODconc / HIvalue
-                        If hltppnc.ODOR Then ppHI.ODOR = AERMODconc / HIvalue
-                        If hltppnc.GENERAL Then ppHI.GENERAL = AERMODconc / HIvalue
+                        If hltppnc.CV Then ppHI.CV = AERMODconc / ChronicREL
+                        If hltppnc.CNS Then ppHI.CNS = AERMODconc / ChronicREL
+                        If hltppnc.IMMUN Then ppHI.IMMUN = AERMODconc / ChronicREL
+                        If hltppnc.KIDNEY Then ppHI.KIDNEY = AERMODconc / ChronicREL
+                        If hltppnc.GILV Then ppHI.GILV = AERMODconc / ChronicREL
+                        If hltppnc.REPRODEVEL Then ppHI.REPRODEVEL = AERMODconc / ChronicREL
+                        If hltppnc.RESP Then ppHI.RESP = AERMODconc / ChronicREL
+                        If hltppnc.SKIN Then ppHI.SKIN = AERMODconc / ChronicREL
+                        If hltppnc.EYE Then ppHI.EYE = AERMODconc / ChronicREL
+                        If hltppnc.BONETEETH Then ppHI.BONETEETH = AERMODconc / ChronicREL
+                        If hltppnc.ENDO Then ppHI.ENDO = AERMODconc / ChronicREL
+                        If hltppnc.BLOOD Then ppHI.BLOOD = AERMODconc / ChronicREL
+                        If hltppnc.ODOR Then ppHI.ODOR = AERMODconc / ChronicREL
+                        If hltppnc.GENERAL Then ppHI.GENERAL = AERMODconc / ChronicREL
                     End If
 
                     If FlagSoil Then
@@ -523,10 +523,10 @@ Partial Module Main
                     ' This must follow all the other pathway blocks, because it sums their MM
                     ' doses. A pathway whose flag is off contributes zero, since its MM variable
                     ' is never assigned and starts at zero. The inhalation MM dose in
-                    ' mlcInhalation is passed in separately.
+                    ' mmInhDose is passed in separately.
                     If FlagMMother Then
-                        mlcMM = mmSoilDose + mmDermalDose + mmWaterDose + mmFishDose + mmCropDose + mmBeefDose + mmDairyDose + mmPorkDose + mmPoultryDose + mmEggsDose
-                        mlcMMother = MMotherChronicCalc(CalcMethod, IntakePercentile, Val(rectArrayPol(j + 2, 94)), Val(rectArrayPol(j + 2, 95)), mlcInhalation, mlcMM)
+                        mmOralDose = mmSoilDose + mmDermalDose + mmWaterDose + mmFishDose + mmCropDose + mmBeefDose + mmDairyDose + mmPorkDose + mmPoultryDose + mmEggsDose
+                        mlcMMother = MMotherChronicCalc(CalcMethod, IntakePercentile, Val(rectArrayPol(j + 2, 94)), Val(rectArrayPol(j + 2, 95)), mmInhDose, mmOralDose)
                         If hltpdnc.CV Then ppHI.CV = ppHI.CV + mlcMMother / Noehx
                         If hltpdnc.CNS Then ppHI.CNS = ppHI.CNS + mlcMMother / Noehx
                         If hltpdnc.IMMUN Then ppHI.IMMUN = ppHI.IMMUN + mlcMMother / Noehx
@@ -554,13 +554,13 @@ Partial Module Main
                         ' second largest. Doses are the keys and pathway names are the values.
                         ' RankOrder keeps two pathways with exactly the same non-zero dose.
                         Dim pathwayList As New SortedList(RankOrder)
-                        Dim pathwayListTemp As New SortedList(RankOrder)
+                        Dim mmPathwayList As New SortedList(RankOrder)
                         Dim firstDriver As String = ""
                         Dim secDriver As String = ""
 
                         Dim firstmultimedia As String = ""
                         Dim secmultimedia As String = ""
-                        Dim run As Integer
+                        Dim numOfMMItem As Integer
 
                         'check if the pollutant has multiple-pathway risk
                         If FlagMMother And mlcMMother <> 0 Then
@@ -570,41 +570,41 @@ Partial Module Main
                             ' is never added. With no non-zero entry both names stay blank, and
                             ' with one entry only the first is set.
                             If mmSoilDose <> 0 Then
-                                pathwayListTemp.Add(mmSoilDose, "SOIL")
+                                mmPathwayList.Add(mmSoilDose, "SOIL")
                             End If
                             If mmDermalDose <> 0 Then
-                                pathwayListTemp.Add(mmDermalDose, "DERMAL")
+                                mmPathwayList.Add(mmDermalDose, "DERMAL")
                             End If
                             If mmWaterDose <> 0 Then
-                                pathwayListTemp.Add(mmWaterDose, "WATER")
+                                mmPathwayList.Add(mmWaterDose, "WATER")
                             End If
                             If mmFishDose <> 0 Then
-                                pathwayListTemp.Add(mmFishDose, "FISH")
+                                mmPathwayList.Add(mmFishDose, "FISH")
                             End If
                             If mmCropDose <> 0 Then
-                                pathwayListTemp.Add(mmCropDose, "CROP")
+                                mmPathwayList.Add(mmCropDose, "CROP")
                             End If
                             If mmBeefDose <> 0 Then
-                                pathwayListTemp.Add(mmBeefDose, "BEEF")
+                                mmPathwayList.Add(mmBeefDose, "BEEF")
                             End If
                             If mmDairyDose <> 0 Then
-                                pathwayListTemp.Add(mmDairyDose, "DAIRY")
+                                mmPathwayList.Add(mmDairyDose, "DAIRY")
                             End If
                             If mmPorkDose <> 0 Then
-                                pathwayListTemp.Add(mmPorkDose, "PIG")
+                                mmPathwayList.Add(mmPorkDose, "PIG")
                             End If
                             If mmPoultryDose <> 0 Then
-                                pathwayListTemp.Add(mmPoultryDose, "CHICKEN")
+                                mmPathwayList.Add(mmPoultryDose, "CHICKEN")
                             End If
                             If mmEggsDose <> 0 Then
-                                pathwayListTemp.Add(mmEggsDose, "EGG")
+                                mmPathwayList.Add(mmEggsDose, "EGG")
                             End If
-                            run = pathwayListTemp.Keys.Count
-                            If run <> 0 Then
-                                firstmultimedia = pathwayListTemp.GetByIndex(run - 1).ToString
+                            numOfMMItem = mmPathwayList.Keys.Count
+                            If numOfMMItem <> 0 Then
+                                firstmultimedia = mmPathwayList.GetByIndex(numOfMMItem - 1).ToString
                             End If
-                            If run > 1 Then
-                                secmultimedia = pathwayListTemp.GetByIndex(run - 2).ToString
+                            If numOfMMItem > 1 Then
+                                secmultimedia = mmPathwayList.GetByIndex(numOfMMItem - 2).ToString
                             End If
 
                             ' The two largest mother's-milk contributors get HighEnd and all
@@ -665,7 +665,7 @@ Partial Module Main
                                 ' result. The chronic doses (mlcSoil and the others) still hold
                                 ' the first-pass HighEnd values, and those values are what gets
                                 ' ranked next.
-                                mlcInhalation = InhalationCalc(FlagTier2, AERMODconc, GLCAdjFactor,
+                                mmInhDose = InhalationCalc(FlagTier2, AERMODconc, GLCAdjFactor,
                                    Val(rectArrayPol(j + 2, 3)), RecType, CalcMethod,
                                    WorkerEF, DBRType1, IntakePercentile, MM.Inh, FlagFAH3rdTrito16, FlagFAH16to70).MMChronicDose
                             End If
@@ -747,8 +747,8 @@ Partial Module Main
                             ' their MM doses. The new mlcMMother is then ranked against the
                             ' first-pass chronic doses.
                             If FlagMMother Then
-                                mlcMM = mmSoilDose + mmDermalDose + mmWaterDose + mmFishDose + mmCropDose + mmBeefDose + mmDairyDose + mmPorkDose + mmPoultryDose + mmEggsDose
-                                mlcMMother = MMotherChronicCalc(CalcMethod, IntakePercentile, Val(rectArrayPol(j + 2, 94)), Val(rectArrayPol(j + 2, 95)), mlcInhalation, mlcMM)
+                                mmOralDose = mmSoilDose + mmDermalDose + mmWaterDose + mmFishDose + mmCropDose + mmBeefDose + mmDairyDose + mmPorkDose + mmPoultryDose + mmEggsDose
+                                mlcMMother = MMotherChronicCalc(CalcMethod, IntakePercentile, Val(rectArrayPol(j + 2, 94)), Val(rectArrayPol(j + 2, 95)), mmInhDose, mmOralDose)
                             End If
 
                         Else
@@ -848,11 +848,11 @@ Partial Module Main
                         fDriver = firstDriver
                         sDriver = secDriver
 
-                        ' FL holds the percentile used for each pathway's own chronic dose in the
-                        ' final pass. Inhalation is always HighEnd, the two drivers are HighEnd,
-                        ' and everything else is Mean. FL.MMilk is used only by the mother's-milk
-                        ' call at the end.
-                        With FL
+                        ' DIntake holds the percentile used for each pathway's own chronic dose in
+                        ' the final pass. Inhalation is always HighEnd, the two drivers are
+                        ' HighEnd, and everything else is Mean. DIntake.MMilk is used only by the
+                        ' mother's-milk call at the end.
+                        With DIntake
 
                             .Inh = "HighEnd"
                             .Soil = "Mean"
@@ -927,25 +927,25 @@ Partial Module Main
                         If FlagInh Then
 
                             ' The inhalation hazard quotient comes from the raw concentration, not
-                            ' from this call. The call is made only to refresh mlcInhalation,
+                            ' from this call. The call is made only to refresh mmInhDose,
                             ' which is an input to the mother's-milk dose at the end of this pass.
-                            mlcInhalation = InhalationCalc(FlagTier2, AERMODconc, GLCAdjFactor,
+                            mmInhDose = InhalationCalc(FlagTier2, AERMODconc, GLCAdjFactor,
                                                Val(rectArrayPol(j + 2, 3)), RecType, CalcMethod,
-                                               WorkerEF, DBRType1, FL.Inh, MM.Inh, FlagFAH3rdTrito16, FlagFAH16to70).MMChronicDose
-                            If hltppnc.CV Then ppHI.CV = AERMODconc / HIvalue
-                            If hltppnc.CNS Then ppHI.CNS = AERMODconc / HIvalue
-                            If hltppnc.IMMUN Then ppHI.IMMUN = AERMODconc / HIvalue
-                            If hltppnc.KIDNEY Then ppHI.KIDNEY = AERMODconc / HIvalue
-                            If hltppnc.GILV Then ppHI.GILV = AERMODconc / HIvalue
-                            If hltppnc.REPRODEVEL Then ppHI.REPRODEVEL = AERMODconc / HIvalue
-                            If hltppnc.RESP Then ppHI.RESP = AERMODconc / HIvalue
-                            If hltppnc.SKIN Then ppHI.SKIN = AERMODconc / HIvalue
-                            If hltppnc.EYE Then ppHI.EYE = AERMODconc / HIvalue
-                            If hltppnc.BONETEETH Then ppHI.BONETEETH = AERMODconc / HIvalue
-                            If hltppnc.ENDO Then ppHI.ENDO = AERMODconc / HIvalue
-                            If hltppnc.BLOOD Then ppHI.BLOOD = AERMODconc / HIvalue
-                            If hltppnc.ODOR Then ppHI.ODOR = AERMODconc / HIvalue
-                            If hltppnc.GENERAL Then ppHI.GENERAL = AERMODconc / HIvalue
+                                               WorkerEF, DBRType1, DIntake.Inh, MM.Inh, FlagFAH3rdTrito16, FlagFAH16to70).MMChronicDose
+                            If hltppnc.CV Then ppHI.CV = AERMODconc / ChronicREL
+                            If hltppnc.CNS Then ppHI.CNS = AERMODconc / ChronicREL
+                            If hltppnc.IMMUN Then ppHI.IMMUN = AERMODconc / ChronicREL
+                            If hltppnc.KIDNEY Then ppHI.KIDNEY = AERMODconc / ChronicREL
+                            If hltppnc.GILV Then ppHI.GILV = AERMODconc / ChronicREL
+                            If hltppnc.REPRODEVEL Then ppHI.REPRODEVEL = AERMODconc / ChronicREL
+                            If hltppnc.RESP Then ppHI.RESP = AERMODconc / ChronicREL
+                            If hltppnc.SKIN Then ppHI.SKIN = AERMODconc / ChronicREL
+                            If hltppnc.EYE Then ppHI.EYE = AERMODconc / ChronicREL
+                            If hltppnc.BONETEETH Then ppHI.BONETEETH = AERMODconc / ChronicREL
+                            If hltppnc.ENDO Then ppHI.ENDO = AERMODconc / ChronicREL
+                            If hltppnc.BLOOD Then ppHI.BLOOD = AERMODconc / ChronicREL
+                            If hltppnc.ODOR Then ppHI.ODOR = AERMODconc / ChronicREL
+                            If hltppnc.GENERAL Then ppHI.GENERAL = AERMODconc / ChronicREL
                         End If
 
 
@@ -953,7 +953,7 @@ Partial Module Main
                         ' hazard quotient, and the MM dose, for mother's milk.
                         If FlagSoil Then
                             With SoilCalc(FlagTier2, AERMODconc, Val(rectArrayPol(j + 2, 4)), RecType, CalcMethod,
-                                          WorkerEF, SoilMixingRate, Deposition, FL.Soil, MM.Soil,
+                                          WorkerEF, SoilMixingRate, Deposition, DIntake.Soil, MM.Soil,
                                           Val(rectArrayPol(j + 2, 74)), Val(rectArrayPol(j + 2, 75)))
                                 mlcSoil = .ChronicDose
                                 mmSoilDose = .MMChronicDose
@@ -977,7 +977,7 @@ Partial Module Main
                         If FlagDermal Then
                             'start Dermal calculations
                             With DermalCalc(FlagTier2, AERMODconc, Val(rectArrayPol(j + 2, 4)), RecType, CalcMethod,
-                                         SoilMixingRate, Deposition, FL.Derm, MM.Derm,
+                                         SoilMixingRate, Deposition, DIntake.Derm, MM.Derm,
                                          Val(rectArrayPol(j + 2, 74)), Val(rectArrayPol(j + 2, 78)), DermalClimate)
                                 mlcDermal = .ChronicDose
                                 mmDermalDose = .MMChronicDose
@@ -999,7 +999,7 @@ Partial Module Main
                         End If
 
                         If FlagWater Then
-                            With WaterCalc(FlagTier2, mlWaterConc, Val(rectArrayPol(j + 2, 4)), RecType, CalcMethod, WorkerEF, Deposition, FL.Water, MM.Water,
+                            With WaterCalc(FlagTier2, mlWaterConc, Val(rectArrayPol(j + 2, 4)), RecType, CalcMethod, WorkerEF, Deposition, DIntake.Water, MM.Water,
                                      HWaterSA, HWaterVolume, HWaterVolYear, HWaterFraction)
                                 mlcWater = .ChronicDose
                                 mmWaterDose = .MMChronicDose
@@ -1022,7 +1022,7 @@ Partial Module Main
                         End If
 
                         If FlagFish Then
-                            With FishCalc(FlagTier2, mlFishConc, Val(rectArrayPol(j + 2, 4)), RecType, CalcMethod, WorkerEF, Deposition, FL.Fish, MM.Fish,
+                            With FishCalc(FlagTier2, mlFishConc, Val(rectArrayPol(j + 2, 4)), RecType, CalcMethod, WorkerEF, Deposition, DIntake.Fish, MM.Fish,
                                          FWaterSA, FWaterVolume, FWaterVolYear, FWaterFraction, Val(rectArrayPol(j + 2, 76)))
                                 mlcFish = .ChronicDose
                                 mmFishDose = .MMChronicDose
@@ -1044,13 +1044,13 @@ Partial Module Main
                         End If
 
                         If FlagCrop Then
-                            Dim cropExposed As ExposedRisk = ExposedCalc(FlagTier2, AERMODconc, Val(rectArrayPol(j + 2, 4)), RecType, CalcMethod, WorkerEF, 0.15, Deposition, FL.Crop, MM.Crop,
+                            Dim cropExposed As ExposedRisk = ExposedCalc(FlagTier2, AERMODconc, Val(rectArrayPol(j + 2, 4)), RecType, CalcMethod, WorkerEF, 0.15, Deposition, DIntake.Crop, MM.Crop,
                                         Val(rectArrayPol(j + 2, 74)), Val(rectArrayPol(j + 2, 75)), Val(rectArrayPol(j + 2, 66)), HExposed)
-                            Dim cropLeafy As LeafyRisk = LeafyCalc(FlagTier2, AERMODconc, Val(rectArrayPol(j + 2, 4)), RecType, CalcMethod, WorkerEF, 0.15, Deposition, FL.Crop, MM.Crop,
+                            Dim cropLeafy As LeafyRisk = LeafyCalc(FlagTier2, AERMODconc, Val(rectArrayPol(j + 2, 4)), RecType, CalcMethod, WorkerEF, 0.15, Deposition, DIntake.Crop, MM.Crop,
                                         Val(rectArrayPol(j + 2, 74)), Val(rectArrayPol(j + 2, 75)), Val(rectArrayPol(j + 2, 65)), HLeafy)
-                            Dim cropRoot As RootRisk = RootCalc(FlagTier2, AERMODconc, Val(rectArrayPol(j + 2, 4)), RecType, CalcMethod, WorkerEF, 0.15, Deposition, FL.Crop, MM.Crop,
+                            Dim cropRoot As RootRisk = RootCalc(FlagTier2, AERMODconc, Val(rectArrayPol(j + 2, 4)), RecType, CalcMethod, WorkerEF, 0.15, Deposition, DIntake.Crop, MM.Crop,
                                         Val(rectArrayPol(j + 2, 74)), Val(rectArrayPol(j + 2, 75)), Val(rectArrayPol(j + 2, 68)), HRoot)
-                            Dim cropProtected As ProtectedRisk = ProtectedCalc(FlagTier2, AERMODconc, Val(rectArrayPol(j + 2, 4)), RecType, CalcMethod, WorkerEF, 0.15, Deposition, FL.Crop, MM.Crop,
+                            Dim cropProtected As ProtectedRisk = ProtectedCalc(FlagTier2, AERMODconc, Val(rectArrayPol(j + 2, 4)), RecType, CalcMethod, WorkerEF, 0.15, Deposition, DIntake.Crop, MM.Crop,
                                         Val(rectArrayPol(j + 2, 74)), Val(rectArrayPol(j + 2, 75)), Val(rectArrayPol(j + 2, 67)), HProtected)
 
                             mlcCrop = cropExposed.ChronicDose + cropLeafy.ChronicDose + cropRoot.ChronicDose + cropProtected.ChronicDose
@@ -1071,7 +1071,7 @@ Partial Module Main
                             If hltpdnc.GENERAL Then ppHI.GENERAL = ppHI.GENERAL + mlcCrop / Noehx
                         End If
                         If FlagBeef Then
-                            With BeefCalc(FlagTier2, mlVegConc, mlWaterConc, Val(rectArrayPol(j + 2, 4)), RecType, CalcMethod, WorkerEF, 0.15, Deposition, FL.Beef, MM.Beef,
+                            With BeefCalc(FlagTier2, mlVegConc, mlWaterConc, Val(rectArrayPol(j + 2, 4)), RecType, CalcMethod, WorkerEF, 0.15, Deposition, DIntake.Beef, MM.Beef,
                                            Val(rectArrayPol(j + 2, 74)), Val(rectArrayPol(j + 2, 75)),
                                     BDWaterSA, BDWaterVolume, BDWaterVolYear, BWaterFraction, 0, BGrazingFraction,
                                            HBeef, Val(rectArrayPol(j + 2, 65)), Val(rectArrayPol(j + 2, 72)))
@@ -1096,7 +1096,7 @@ Partial Module Main
                         End If
                         If FlagDairy Then
                             With DairyCalc(FlagTier2, mlVegConc, mlWaterConc, Val(rectArrayPol(j + 2, 4)), RecType, CalcMethod, WorkerEF,
-                                                   0.15, Deposition, FL.Dairy, MM.Dairy, Val(rectArrayPol(j + 2, 74)), Val(rectArrayPol(j + 2, 75)),
+                                                   0.15, Deposition, DIntake.Dairy, MM.Dairy, Val(rectArrayPol(j + 2, 74)), Val(rectArrayPol(j + 2, 75)),
                                                    BDWaterSA, BDWaterVolume, BDWaterVolYear, BWaterFraction, 0, DGrazingFraction, HDairy, Val(rectArrayPol(j + 2, 65)), Val(rectArrayPol(j + 2, 69)))
                                 mlcDairy = .ChronicDose
                                 mmDairyDose = .MMChronicDose
@@ -1118,7 +1118,7 @@ Partial Module Main
                         End If
 
                         If FlagPig Then
-                            With PorkCalc(FlagTier2, AERMODconc, mlWaterConc, Val(rectArrayPol(j + 2, 4)), RecType, CalcMethod, WorkerEF, 0.15, Deposition, FL.Pig, MM.Pig,
+                            With PorkCalc(FlagTier2, AERMODconc, mlWaterConc, Val(rectArrayPol(j + 2, 4)), RecType, CalcMethod, WorkerEF, 0.15, Deposition, DIntake.Pig, MM.Pig,
                                           Val(rectArrayPol(j + 2, 74)), Val(rectArrayPol(j + 2, 75)),
                                           PCWaterSA, PCWaterVolume, PCWaterVolYear, PWaterFraction, PFOnsiteFeed, PFGround,
                                           HPork, Val(rectArrayPol(j + 2, 73)), Val(rectArrayPol(j + 2, 65)),
@@ -1144,7 +1144,7 @@ Partial Module Main
 
                         If FlagChicken Then
                             With PoultryCalc(FlagTier2, AERMODconc, mlWaterConc, Val(rectArrayPol(j + 2, 4)), RecType, CalcMethod, WorkerEF,
-                                                    0.15, Deposition, FL.Chick, MM.Chick, Val(rectArrayPol(j + 2, 74)), Val(rectArrayPol(j + 2, 75)),
+                                                    0.15, Deposition, DIntake.Chick, MM.Chick, Val(rectArrayPol(j + 2, 74)), Val(rectArrayPol(j + 2, 75)),
                                                     PCWaterSA, PCWaterVolume, PCWaterVolYear, CWaterFraction, CFOnsiteFeed, CFGround, HPoultry, Val(rectArrayPol(j + 2, 71)),
                                                     Val(rectArrayPol(j + 2, 65)),
                                                     Val(rectArrayPol(j + 2, 66)), Val(rectArrayPol(j + 2, 67)), Val(rectArrayPol(j + 2, 68)), PFLeafy, PFExposed, PFProtected, PFRoot)
@@ -1169,7 +1169,7 @@ Partial Module Main
                         End If
 
                         If FlagEgg Then
-                            With EggsCalc(FlagTier2, AERMODconc, mlWaterConc, Val(rectArrayPol(j + 2, 4)), RecType, CalcMethod, WorkerEF, 0.15, Deposition, FL.Egg, MM.Egg,
+                            With EggsCalc(FlagTier2, AERMODconc, mlWaterConc, Val(rectArrayPol(j + 2, 4)), RecType, CalcMethod, WorkerEF, 0.15, Deposition, DIntake.Egg, MM.Egg,
                                           Val(rectArrayPol(j + 2, 74)), Val(rectArrayPol(j + 2, 75)),
                                           PCWaterSA, PCWaterVolume, PCWaterVolYear, EWaterFraction, EFOnsiteFeed, EFGround, HEggs, Val(rectArrayPol(j + 2, 70)), Val(rectArrayPol(j + 2, 65)),
                                           Val(rectArrayPol(j + 2, 66)), Val(rectArrayPol(j + 2, 67)), Val(rectArrayPol(j + 2, 68)), PFLeafy, PFExposed, PFProtected, PFRoot)
@@ -1193,12 +1193,12 @@ Partial Module Main
                         End If
 
                         If FlagMMother Then
-                            mlcMM = mmSoilDose + mmDermalDose + mmWaterDose + mmFishDose + mmCropDose + mmBeefDose + mmDairyDose + mmPorkDose + mmPoultryDose + mmEggsDose
+                            mmOralDose = mmSoilDose + mmDermalDose + mmWaterDose + mmFishDose + mmCropDose + mmBeefDose + mmDairyDose + mmPorkDose + mmPoultryDose + mmEggsDose
 
-                            ' Unlike the earlier passes, this call uses FL.MMilk instead of
+                            ' Unlike the earlier passes, this call uses DIntake.MMilk instead of
                             ' IntakePercentile. Mother's milk therefore gets HighEnd only when it
                             ' was itself one of the two drivers.
-                            mlcMMother = MMotherChronicCalc(CalcMethod, FL.MMilk, Val(rectArrayPol(j + 2, 94)), Val(rectArrayPol(j + 2, 95)), mlcInhalation, mlcMM)
+                            mlcMMother = MMotherChronicCalc(CalcMethod, DIntake.MMilk, Val(rectArrayPol(j + 2, 94)), Val(rectArrayPol(j + 2, 95)), mmInhDose, mmOralDose)
                             If hltpdnc.CV Then ppHI.CV = ppHI.CV + mlcMMother / Noehx
                             If hltpdnc.CNS Then ppHI.CNS = ppHI.CNS + mlcMMother / Noehx
                             If hltpdnc.IMMUN Then ppHI.IMMUN = ppHI.IMMUN + mlcMMother / Noehx
@@ -1223,9 +1223,9 @@ Partial Module Main
 
                     ' CalcMethod and the two scenario strings are joined with no separator. The
                     ' result fills the SCENARIO column in both files.
-                    mlsDirSpecs = "NonCancerChronic" & CalcMethod & ScenarioInfo & ScenarioUD
+                    mlsScenario = "NonCancerChronic" & CalcMethod & ScenarioInfo & ScenarioUD
 
-                    mlsLineStr = mlsLineStr & mlsDirSpecs & mlsTempStr
+                    mlsLineStr = mlsLineStr & mlsScenario & mlsTempStr
                     ' Each value is written as "0.0###e+00", which gives one to four mantissa
                     ' decimals and a two-digit signed exponent. For example, 0.25 becomes 2.5e-01
                     ' and 0.0012345 becomes 1.2345e-03.
@@ -1270,39 +1270,39 @@ Partial Module Main
                     If RecInd = -1 Then
                         swCSV.WriteLine(mlsLineStr)
 
-                    ElseIf RecInd = gAARecept Then
+                    ElseIf RecInd = mlRecNum Then
                         swCSV.WriteLine(mlsLineStr)
                     End If           'Check if current row contains receptor of interest
 
                     'store all results for each receptor and each media and each pollutant to array TotalMediChronic()
-                    TotalMediChronic(gAARecept - 1, 0) = gAARecept.ToString
+                    TotalMediChronic(mlRecNum - 1, 0) = mlRecNum.ToString
                     ' Columns 0 to 5 are overwritten for every pollutant, so the summary shows the
                     ' last pollutant file's group, net ID, coordinates and scenario for each
                     ' receptor number.
-                    TotalMediChronic(gAARecept - 1, 1) = mlsGroupID
-                    TotalMediChronic(gAARecept - 1, 2) = mlsNetID
-                    TotalMediChronic(gAARecept - 1, 3) = mlCenX.ToString
-                    TotalMediChronic(gAARecept - 1, 4) = mlCenY.ToString
-                    TotalMediChronic(gAARecept - 1, 5) = mlsDirSpecs
+                    TotalMediChronic(mlRecNum - 1, 1) = mlsGroupID
+                    TotalMediChronic(mlRecNum - 1, 2) = mlsNetID
+                    TotalMediChronic(mlRecNum - 1, 3) = mlCenX.ToString
+                    TotalMediChronic(mlRecNum - 1, 4) = mlCenY.ToString
+                    TotalMediChronic(mlRecNum - 1, 5) = mlsScenario
                     ' Sums the hazard quotients of all pollutants per receptor and endpoint, which
                     ' gives the hazard index. For example, CNS values of 0.3 and 0.2 from two
                     ' pollutants give 0.5. These cells start as Nothing, which late-bound addition
                     ' treats as zero on the first pollutant. Every record is summed, even when
                     ' RecInd limits what is written to the detail file.
-                    TotalMediChronic(gAARecept - 1, 6) += ppHI.CV
-                    TotalMediChronic(gAARecept - 1, 7) += ppHI.CNS
-                    TotalMediChronic(gAARecept - 1, 8) += ppHI.IMMUN
-                    TotalMediChronic(gAARecept - 1, 9) += ppHI.KIDNEY
-                    TotalMediChronic(gAARecept - 1, 10) += ppHI.GILV
-                    TotalMediChronic(gAARecept - 1, 11) += ppHI.REPRODEVEL
-                    TotalMediChronic(gAARecept - 1, 12) += ppHI.RESP
-                    TotalMediChronic(gAARecept - 1, 13) += ppHI.SKIN
-                    TotalMediChronic(gAARecept - 1, 14) += ppHI.EYE
-                    TotalMediChronic(gAARecept - 1, 15) += ppHI.BONETEETH
-                    TotalMediChronic(gAARecept - 1, 16) += ppHI.ENDO
-                    TotalMediChronic(gAARecept - 1, 17) += ppHI.BLOOD
-                    TotalMediChronic(gAARecept - 1, 18) += ppHI.ODOR
-                    TotalMediChronic(gAARecept - 1, 19) += ppHI.GENERAL
+                    TotalMediChronic(mlRecNum - 1, 6) += ppHI.CV
+                    TotalMediChronic(mlRecNum - 1, 7) += ppHI.CNS
+                    TotalMediChronic(mlRecNum - 1, 8) += ppHI.IMMUN
+                    TotalMediChronic(mlRecNum - 1, 9) += ppHI.KIDNEY
+                    TotalMediChronic(mlRecNum - 1, 10) += ppHI.GILV
+                    TotalMediChronic(mlRecNum - 1, 11) += ppHI.REPRODEVEL
+                    TotalMediChronic(mlRecNum - 1, 12) += ppHI.RESP
+                    TotalMediChronic(mlRecNum - 1, 13) += ppHI.SKIN
+                    TotalMediChronic(mlRecNum - 1, 14) += ppHI.EYE
+                    TotalMediChronic(mlRecNum - 1, 15) += ppHI.BONETEETH
+                    TotalMediChronic(mlRecNum - 1, 16) += ppHI.ENDO
+                    TotalMediChronic(mlRecNum - 1, 17) += ppHI.BLOOD
+                    TotalMediChronic(mlRecNum - 1, 18) += ppHI.ODOR
+                    TotalMediChronic(mlRecNum - 1, 19) += ppHI.GENERAL
 
                 End If
             End While 'End of looping through lines of AERMOD chronic file
