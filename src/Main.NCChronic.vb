@@ -96,19 +96,19 @@ Partial Module Main
                 ' iterations. Each is assigned before it is read within a record, so no value
                 ' passes from one record to the next.
                 Dim TotalDose As Double
-                Dim HE_NCC_Document_ID, Avg_NCC_Document_ID As String
+                Dim SecondDriver, ThirdDriver As String
                 Dim inlay As DIntakeP
                 Dim minlay As MDIntakeP
                 Dim TotalDoseToHIHE_Pathway_NCC_Inh As TOHQinh
                 Dim TotalDoseToHIHE_Pathway_NCC_Derm As TOHQoral
                 Dim TotalDoseToHIHE_CriEffect_NCC_Inh As TOHIs
-                Dim GLCStick20Transfer, PastureConc, FishConc, WaterConc As Double
-                Dim BodyWeight As Single
+                Dim AirConc, PastureConc, FishConc, WaterConc As Double
+                Dim ChronicREL As Single
                 Dim SAFactor As Single
                 Dim NCCScenario As String
 
                 'Concentrations for conditional analysis
-                GLCStick20Transfer = Val(GLCArray(5)) * Val(rectArrayPol(i + 2, 77))
+                AirConc = Val(GLCArray(5)) * Val(rectArrayPol(i + 2, 77))
                 ' All four concentrations use the same multiplier from column 77; input fields 5,
                 ' 7, 8 and 9 hold the base values. Example: field 5 of 0.4 and column 77 of 2.5
                 ' give 1.0. Val reads only the leading number of its text and returns 0 when there
@@ -272,9 +272,9 @@ Partial Module Main
                 TotalDoseToHIHE_CriEffect_NCC_Inh.GENERAL = 0
 
                 ' Val returns a Double that is narrowed to Single here. Both values are used only
-                ' as divisors: BodyWeight divides the air concentration, and SAFactor divides
+                ' as divisors: ChronicREL divides the air concentration, and SAFactor divides
                 ' every other pathway dose.
-                BodyWeight = Val(rectArrayPol(i + 2, 6))
+                ChronicREL = Val(rectArrayPol(i + 2, 6))
                 SAFactor = Val(rectArrayPol(i + 2, 7))
 
                 '********************************************************************************************************
@@ -286,7 +286,7 @@ Partial Module Main
                 If FlagInh = True Then
 
                     'Get dose from the last pathway to be used by MMother module to add doses
-                    InhMeanDose = Inhalation.InhalationCalc(FlagTier2, GLCStick20Transfer, GLCAdjFactor, Val(rectArrayPol(i + 2, 3)), RecType,
+                    InhMeanDose = Inhalation.InhalationCalc(FlagTier2, AirConc, GLCAdjFactor, Val(rectArrayPol(i + 2, 3)), RecType,
                                                             CalcMethod, WorkerEF, DBRType1, IntakePercentile, IntakePercentile, FlagFAH3rdTrito16, FlagFAH16to70).MMChronicDose
 
                     'Get dose from the last pathway to compare to Screening Levels for all percentiles
@@ -295,50 +295,50 @@ Partial Module Main
                         ' therefore run before any other pathway adds into the organ totals;
                         ' placed later, it would overwrite their contributions. The value is the
                         ' air concentration divided by column 6 and does not depend on any intake
-                        ' percentile. Example: GLCStick20Transfer 2.0 and BodyWeight 4.0 put 0.5
-                        ' into each organ flagged in columns 23 to 36. A BodyWeight of 0, which
+                        ' percentile. Example: AirConc 2.0 and ChronicREL 4.0 put 0.5
+                        ' into each organ flagged in columns 23 to 36. A ChronicREL of 0, which
                         ' Val returns for a blank or non-numeric cell, gives positive infinity, or
                         ' NaN when the concentration is also 0, not an exception.
-                        TotalDoseToHIHE_CriEffect_NCC_Inh.CV = GLCStick20Transfer / BodyWeight
+                        TotalDoseToHIHE_CriEffect_NCC_Inh.CV = AirConc / ChronicREL
                     End If
                     If TotalDoseToHIHE_Pathway_NCC_Inh.CNS = True Then
-                        TotalDoseToHIHE_CriEffect_NCC_Inh.CNS = GLCStick20Transfer / BodyWeight
+                        TotalDoseToHIHE_CriEffect_NCC_Inh.CNS = AirConc / ChronicREL
                     End If
                     If TotalDoseToHIHE_Pathway_NCC_Inh.IMMUN = True Then
-                        TotalDoseToHIHE_CriEffect_NCC_Inh.IMMUN = GLCStick20Transfer / BodyWeight
+                        TotalDoseToHIHE_CriEffect_NCC_Inh.IMMUN = AirConc / ChronicREL
                     End If
                     If TotalDoseToHIHE_Pathway_NCC_Inh.KIDNEY = True Then
-                        TotalDoseToHIHE_CriEffect_NCC_Inh.KIDNEY = GLCStick20Transfer / BodyWeight
+                        TotalDoseToHIHE_CriEffect_NCC_Inh.KIDNEY = AirConc / ChronicREL
                     End If
                     If TotalDoseToHIHE_Pathway_NCC_Inh.GILV = True Then
-                        TotalDoseToHIHE_CriEffect_NCC_Inh.GILV = GLCStick20Transfer / BodyWeight
+                        TotalDoseToHIHE_CriEffect_NCC_Inh.GILV = AirConc / ChronicREL
                     End If
                     If TotalDoseToHIHE_Pathway_NCC_Inh.REPRODEVEL = True Then
-                        TotalDoseToHIHE_CriEffect_NCC_Inh.REPRODEVEL = GLCStick20Transfer / BodyWeight
+                        TotalDoseToHIHE_CriEffect_NCC_Inh.REPRODEVEL = AirConc / ChronicREL
                     End If
                     If TotalDoseToHIHE_Pathway_NCC_Inh.RESP = True Then
-                        TotalDoseToHIHE_CriEffect_NCC_Inh.RESP = GLCStick20Transfer / BodyWeight
+                        TotalDoseToHIHE_CriEffect_NCC_Inh.RESP = AirConc / ChronicREL
                     End If
                     If TotalDoseToHIHE_Pathway_NCC_Inh.SKIN = True Then
-                        TotalDoseToHIHE_CriEffect_NCC_Inh.SKIN = GLCStick20Transfer / BodyWeight
+                        TotalDoseToHIHE_CriEffect_NCC_Inh.SKIN = AirConc / ChronicREL
                     End If
                     If TotalDoseToHIHE_Pathway_NCC_Inh.EYE = True Then
-                        TotalDoseToHIHE_CriEffect_NCC_Inh.EYE = GLCStick20Transfer / BodyWeight
+                        TotalDoseToHIHE_CriEffect_NCC_Inh.EYE = AirConc / ChronicREL
                     End If
                     If TotalDoseToHIHE_Pathway_NCC_Inh.BONETEETH = True Then
-                        TotalDoseToHIHE_CriEffect_NCC_Inh.BONETEETH = GLCStick20Transfer / BodyWeight
+                        TotalDoseToHIHE_CriEffect_NCC_Inh.BONETEETH = AirConc / ChronicREL
                     End If
                     If TotalDoseToHIHE_Pathway_NCC_Inh.ENDO = True Then
-                        TotalDoseToHIHE_CriEffect_NCC_Inh.ENDO = GLCStick20Transfer / BodyWeight
+                        TotalDoseToHIHE_CriEffect_NCC_Inh.ENDO = AirConc / ChronicREL
                     End If
                     If TotalDoseToHIHE_Pathway_NCC_Inh.BLOOD = True Then
-                        TotalDoseToHIHE_CriEffect_NCC_Inh.BLOOD = GLCStick20Transfer / BodyWeight
+                        TotalDoseToHIHE_CriEffect_NCC_Inh.BLOOD = AirConc / ChronicREL
                     End If
                     If TotalDoseToHIHE_Pathway_NCC_Inh.ODOR = True Then
-                        TotalDoseToHIHE_CriEffect_NCC_Inh.ODOR = GLCStick20Transfer / BodyWeight
+                        TotalDoseToHIHE_CriEffect_NCC_Inh.ODOR = AirConc / ChronicREL
                     End If
                     If TotalDoseToHIHE_Pathway_NCC_Inh.GENERAL = True Then
-                        TotalDoseToHIHE_CriEffect_NCC_Inh.GENERAL = GLCStick20Transfer / BodyWeight
+                        TotalDoseToHIHE_CriEffect_NCC_Inh.GENERAL = AirConc / ChronicREL
                     End If
 
                 End If
@@ -350,7 +350,7 @@ Partial Module Main
                     ' Soil starts from the air concentration with column 4 and columns 74 and 75.
                     ' Column 4 recurs in every non-inhalation call, while inhalation reads column
                     ' 3.
-                    With Soil.SoilCalc(FlagTier2, GLCStick20Transfer, Val(rectArrayPol(i + 2, 4)), RecType, CalcMethod, WorkerEF,
+                    With Soil.SoilCalc(FlagTier2, AirConc, Val(rectArrayPol(i + 2, 4)), RecType, CalcMethod, WorkerEF,
                                        SoilMixingRate, Deposition, IntakePercentile, IntakePercentile,
                                        Val(rectArrayPol(i + 2, 74)), Val(rectArrayPol(i + 2, 75)))
                         ' In this first round both percentile arguments are IntakePercentile.
@@ -418,7 +418,7 @@ Partial Module Main
                     ' Dermal reads column 78 where soil reads 75, takes DermalClimate and receives
                     ' no WorkerEF argument. It still adds into the organs flagged in columns 37 to
                     ' 50, like every other non-inhalation pathway.
-                    With Dermal.DermalCalc(FlagTier2, GLCStick20Transfer, Val(rectArrayPol(i + 2, 4)), RecType, CalcMethod,
+                    With Dermal.DermalCalc(FlagTier2, AirConc, Val(rectArrayPol(i + 2, 4)), RecType, CalcMethod,
                                            SoilMixingRate, Deposition, IntakePercentile, IntakePercentile,
                                            Val(rectArrayPol(i + 2, 74)), Val(rectArrayPol(i + 2, 78)), DermalClimate)
                         DermalHEDose = .ChronicDose
@@ -595,13 +595,13 @@ Partial Module Main
                     ' value: 66 for ExposedCalc, 65 for LeafyCalc, 68 for RootCalc and 67 for
                     ' ProtectedCalc. The literal 0.15 is passed unchanged to every crop and animal
                     ' call in this method.
-                    Dim ExposedDose As ExposedRisk = Crops.ExposedCalc(FlagTier2, GLCStick20Transfer, Val(rectArrayPol(i + 2, 4)), RecType, CalcMethod, WorkerEF, 0.15, Deposition, IntakePercentile, IntakePercentile,
+                    Dim ExposedDose As ExposedRisk = Crops.ExposedCalc(FlagTier2, AirConc, Val(rectArrayPol(i + 2, 4)), RecType, CalcMethod, WorkerEF, 0.15, Deposition, IntakePercentile, IntakePercentile,
                                        Val(rectArrayPol(i + 2, 74)), Val(rectArrayPol(i + 2, 75)), Val(rectArrayPol(i + 2, 66)), HExposed)
-                    Dim LeafyDose As LeafyRisk = Crops.LeafyCalc(FlagTier2, GLCStick20Transfer, Val(rectArrayPol(i + 2, 4)), RecType, CalcMethod, WorkerEF, 0.15, Deposition, IntakePercentile, IntakePercentile,
+                    Dim LeafyDose As LeafyRisk = Crops.LeafyCalc(FlagTier2, AirConc, Val(rectArrayPol(i + 2, 4)), RecType, CalcMethod, WorkerEF, 0.15, Deposition, IntakePercentile, IntakePercentile,
                                        Val(rectArrayPol(i + 2, 74)), Val(rectArrayPol(i + 2, 75)), Val(rectArrayPol(i + 2, 65)), HLeafy)
-                    Dim RootDose As RootRisk = Crops.RootCalc(FlagTier2, GLCStick20Transfer, Val(rectArrayPol(i + 2, 4)), RecType, CalcMethod, WorkerEF, 0.15, Deposition, IntakePercentile, IntakePercentile,
+                    Dim RootDose As RootRisk = Crops.RootCalc(FlagTier2, AirConc, Val(rectArrayPol(i + 2, 4)), RecType, CalcMethod, WorkerEF, 0.15, Deposition, IntakePercentile, IntakePercentile,
                                        Val(rectArrayPol(i + 2, 74)), Val(rectArrayPol(i + 2, 75)), Val(rectArrayPol(i + 2, 68)), HRoot)
-                    Dim ProtectedDose As ProtectedRisk = Crops.ProtectedCalc(FlagTier2, GLCStick20Transfer, Val(rectArrayPol(i + 2, 4)), RecType, CalcMethod, WorkerEF, 0.15, Deposition, IntakePercentile, IntakePercentile,
+                    Dim ProtectedDose As ProtectedRisk = Crops.ProtectedCalc(FlagTier2, AirConc, Val(rectArrayPol(i + 2, 4)), RecType, CalcMethod, WorkerEF, 0.15, Deposition, IntakePercentile, IntakePercentile,
                                        Val(rectArrayPol(i + 2, 74)), Val(rectArrayPol(i + 2, 75)), Val(rectArrayPol(i + 2, 67)), HProtected)
 
                     ' Both sums take the same four results. A fifth crop call would have to be
@@ -785,7 +785,7 @@ Partial Module Main
                     ' Pig, chicken and egg share the PCWater parameters and the PF crop fractions,
                     ' each with its own water fraction, feed fractions and H value. Pig reads
                     ' column 73, chicken 71 and egg 70, plus crop columns 65 to 68.
-                    With Pork.PorkCalc(FlagTier2, GLCStick20Transfer, WaterConc, Val(rectArrayPol(i + 2, 4)), RecType, CalcMethod, WorkerEF,
+                    With Pork.PorkCalc(FlagTier2, AirConc, WaterConc, Val(rectArrayPol(i + 2, 4)), RecType, CalcMethod, WorkerEF,
                                        0.15, Deposition, IntakePercentile, IntakePercentile,
                                        Val(rectArrayPol(i + 2, 74)), Val(rectArrayPol(i + 2, 75)),
                                        PCWaterSA, PCWaterVolume, PCWaterVolYear, PWaterFraction,
@@ -846,7 +846,7 @@ Partial Module Main
                 '*****************************************************************************************************
                 'Chicken and deposition for conditional analysis
                 If FlagChicken = True Then
-                    With Poultry.PoultryCalc(FlagTier2, GLCStick20Transfer, WaterConc, Val(rectArrayPol(i + 2, 4)), RecType,
+                    With Poultry.PoultryCalc(FlagTier2, AirConc, WaterConc, Val(rectArrayPol(i + 2, 4)), RecType,
                                              CalcMethod, WorkerEF, 0.15, Deposition, IntakePercentile, IntakePercentile,
                                              Val(rectArrayPol(i + 2, 74)), Val(rectArrayPol(i + 2, 75)),
                                              PCWaterSA, PCWaterVolume, PCWaterVolYear, CWaterFraction,
@@ -907,7 +907,7 @@ Partial Module Main
                 '*********************************************************************************************************
                 'Egg and deposition for conditional analysis
                 If FlagEgg = True Then
-                    With Eggs.EggsCalc(FlagTier2, GLCStick20Transfer, WaterConc, Val(rectArrayPol(i + 2, 4)), RecType,
+                    With Eggs.EggsCalc(FlagTier2, AirConc, WaterConc, Val(rectArrayPol(i + 2, 4)), RecType,
                                        CalcMethod, WorkerEF, 0.15, Deposition, IntakePercentile, IntakePercentile,
                                        Val(rectArrayPol(i + 2, 74)), Val(rectArrayPol(i + 2, 75)),
                                        PCWaterSA, PCWaterVolume, PCWaterVolYear, EWaterFraction,
@@ -1179,20 +1179,20 @@ Partial Module Main
                             ' the end of this block. The organ totals are not touched anywhere in
                             ' this block.
                             InhMeanDose =
-                                Inhalation.InhalationCalc(FlagTier2, GLCStick20Transfer, GLCAdjFactor, Val(rectArrayPol(i + 2, 3)), RecType,
+                                Inhalation.InhalationCalc(FlagTier2, AirConc, GLCAdjFactor, Val(rectArrayPol(i + 2, 3)), RecType,
                                                           CalcMethod, WorkerEF, DBRType1, IntakePercentile, minlay.Inh, FlagFAH3rdTrito16, FlagFAH16to70).MMChronicDose
                         End If
 
                         If FlagSoil = True Then
                             SoilMeanDose =
-                                Soil.SoilCalc(FlagTier2, GLCStick20Transfer, Val(rectArrayPol(i + 2, 4)), RecType, CalcMethod, WorkerEF,
+                                Soil.SoilCalc(FlagTier2, AirConc, Val(rectArrayPol(i + 2, 4)), RecType, CalcMethod, WorkerEF,
                                               SoilMixingRate, Deposition, IntakePercentile, minlay.Soil,
                                               Val(rectArrayPol(i + 2, 74)), Val(rectArrayPol(i + 2, 75))).MMChronicDose
                         End If
 
                         If FlagDermal = True Then
                             DermalMeanDose =
-                                Dermal.DermalCalc(FlagTier2, GLCStick20Transfer, Val(rectArrayPol(i + 2, 4)), RecType,
+                                Dermal.DermalCalc(FlagTier2, AirConc, Val(rectArrayPol(i + 2, 4)), RecType,
                                                   CalcMethod, SoilMixingRate, Deposition, IntakePercentile, minlay.Derm,
                                                   Val(rectArrayPol(i + 2, 74)), Val(rectArrayPol(i + 2, 78)), DermalClimate).MMChronicDose
                         End If
@@ -1215,19 +1215,19 @@ Partial Module Main
                         ' raised or kept together.
                         If FlagCrop = True Then
                             CropDoseMean =
-                                Crops.ExposedCalc(FlagTier2, GLCStick20Transfer, Val(rectArrayPol(i + 2, 4)), RecType,
+                                Crops.ExposedCalc(FlagTier2, AirConc, Val(rectArrayPol(i + 2, 4)), RecType,
                                                   CalcMethod, WorkerEF, 0.15, Deposition, IntakePercentile, minlay.Crop,
                                                   Val(rectArrayPol(i + 2, 74)), Val(rectArrayPol(i + 2, 75)),
                                                   Val(rectArrayPol(i + 2, 66)),
-                                                  HExposed).MMChronicDose + Crops.LeafyCalc(FlagTier2, GLCStick20Transfer, Val(rectArrayPol(i + 2, 4)), RecType,
+                                                  HExposed).MMChronicDose + Crops.LeafyCalc(FlagTier2, AirConc, Val(rectArrayPol(i + 2, 4)), RecType,
                                                   CalcMethod, WorkerEF, 0.15, Deposition, IntakePercentile, minlay.Crop,
                                                   Val(rectArrayPol(i + 2, 74)), Val(rectArrayPol(i + 2, 75)),
                                                   Val(rectArrayPol(i + 2, 65)),
-                                                  HLeafy).MMChronicDose + Crops.RootCalc(FlagTier2, GLCStick20Transfer, Val(rectArrayPol(i + 2, 4)), RecType,
+                                                  HLeafy).MMChronicDose + Crops.RootCalc(FlagTier2, AirConc, Val(rectArrayPol(i + 2, 4)), RecType,
                                                   CalcMethod, WorkerEF, 0.15, Deposition, IntakePercentile, minlay.Crop,
                                                   Val(rectArrayPol(i + 2, 74)), Val(rectArrayPol(i + 2, 75)),
                                                   Val(rectArrayPol(i + 2, 68)),
-                                                  HRoot).MMChronicDose + Crops.ProtectedCalc(FlagTier2, GLCStick20Transfer, Val(rectArrayPol(i + 2, 4)), RecType,
+                                                  HRoot).MMChronicDose + Crops.ProtectedCalc(FlagTier2, AirConc, Val(rectArrayPol(i + 2, 4)), RecType,
                                                   CalcMethod, WorkerEF, 0.15, Deposition, IntakePercentile, minlay.Crop,
                                                   Val(rectArrayPol(i + 2, 74)), Val(rectArrayPol(i + 2, 75)),
                                                   Val(rectArrayPol(i + 2, 67)),
@@ -1254,7 +1254,7 @@ Partial Module Main
 
                         If FlagPig = True Then
                             PigDoseMean =
-                                Pork.PorkCalc(FlagTier2, GLCStick20Transfer, WaterConc, Val(rectArrayPol(i + 2, 4)), RecType,
+                                Pork.PorkCalc(FlagTier2, AirConc, WaterConc, Val(rectArrayPol(i + 2, 4)), RecType,
                                               CalcMethod, WorkerEF, 0.15, Deposition, IntakePercentile, minlay.Pig,
                                               Val(rectArrayPol(i + 2, 74)), Val(rectArrayPol(i + 2, 75)),
                                               PCWaterSA, PCWaterVolume, PCWaterVolYear, PWaterFraction, PFOnsiteFeed,
@@ -1266,7 +1266,7 @@ Partial Module Main
 
                         If FlagChicken = True Then
                             ChickenDoseMean =
-                                Poultry.PoultryCalc(FlagTier2, GLCStick20Transfer, WaterConc, Val(rectArrayPol(i + 2, 4)), RecType,
+                                Poultry.PoultryCalc(FlagTier2, AirConc, WaterConc, Val(rectArrayPol(i + 2, 4)), RecType,
                                                     CalcMethod, WorkerEF, 0.15, Deposition, IntakePercentile, minlay.Chick,
                                                     Val(rectArrayPol(i + 2, 74)), Val(rectArrayPol(i + 2, 75)),
                                                     PCWaterSA, PCWaterVolume, PCWaterVolYear, CWaterFraction, CFOnsiteFeed,
@@ -1278,7 +1278,7 @@ Partial Module Main
 
                         If FlagEgg = True Then
                             EggDoseMean =
-                                Eggs.EggsCalc(FlagTier2, GLCStick20Transfer, WaterConc, Val(rectArrayPol(i + 2, 4)), RecType,
+                                Eggs.EggsCalc(FlagTier2, AirConc, WaterConc, Val(rectArrayPol(i + 2, 4)), RecType,
                                               CalcMethod, WorkerEF, 0.15, Deposition, IntakePercentile, minlay.Egg,
                                               Val(rectArrayPol(i + 2, 74)), Val(rectArrayPol(i + 2, 75)),
                                               PCWaterSA, PCWaterVolume, PCWaterVolYear, EWaterFraction, EFOnsiteFeed,
@@ -1395,10 +1395,10 @@ Partial Module Main
                         t2 = CStr(sort.GetByIndex(n - 2))
                     End If
 
-                    ' These hold pathway names, not identifiers: the largest and second-largest
-                    ' high-end contributors, written under 2ND_DRIVER and 3RD_DRIVER.
-                    HE_NCC_Document_ID = t1
-                    Avg_NCC_Document_ID = t2
+                    ' The largest and second-largest high-end contributors, written under
+                    ' 2ND_DRIVER and 3RD_DRIVER.
+                    SecondDriver = t1
+                    ThirdDriver = t2
 
                     ' inlay drives the high-end side of the final recomputation. Inhalation is
                     ' always "HighEnd", the pathways named by t1 and t2 are raised to "HighEnd",
@@ -1488,50 +1488,50 @@ Partial Module Main
                         ' InhMeanDose is refreshed here because the milk call at the end of this
                         ' pass reads it.
                         InhMeanDose =
-                            Inhalation.InhalationCalc(FlagTier2, GLCStick20Transfer, GLCAdjFactor, Val(rectArrayPol(i + 2, 3)), RecType,
+                            Inhalation.InhalationCalc(FlagTier2, AirConc, GLCAdjFactor, Val(rectArrayPol(i + 2, 3)), RecType,
                                                       CalcMethod, WorkerEF, DBRType1, inlay.Inh, minlay.Inh, FlagFAH3rdTrito16, FlagFAH16to70).MMChronicDose
 
                         If TotalDoseToHIHE_Pathway_NCC_Inh.CV = True Then
-                            TotalDoseToHIHE_CriEffect_NCC_Inh.CV = GLCStick20Transfer / BodyWeight
+                            TotalDoseToHIHE_CriEffect_NCC_Inh.CV = AirConc / ChronicREL
                         End If
                         If TotalDoseToHIHE_Pathway_NCC_Inh.CNS = True Then
-                            TotalDoseToHIHE_CriEffect_NCC_Inh.CNS = GLCStick20Transfer / BodyWeight
+                            TotalDoseToHIHE_CriEffect_NCC_Inh.CNS = AirConc / ChronicREL
                         End If
                         If TotalDoseToHIHE_Pathway_NCC_Inh.IMMUN = True Then
-                            TotalDoseToHIHE_CriEffect_NCC_Inh.IMMUN = GLCStick20Transfer / BodyWeight
+                            TotalDoseToHIHE_CriEffect_NCC_Inh.IMMUN = AirConc / ChronicREL
                         End If
                         If TotalDoseToHIHE_Pathway_NCC_Inh.KIDNEY = True Then
-                            TotalDoseToHIHE_CriEffect_NCC_Inh.KIDNEY = GLCStick20Transfer / BodyWeight
+                            TotalDoseToHIHE_CriEffect_NCC_Inh.KIDNEY = AirConc / ChronicREL
                         End If
                         If TotalDoseToHIHE_Pathway_NCC_Inh.GILV = True Then
-                            TotalDoseToHIHE_CriEffect_NCC_Inh.GILV = GLCStick20Transfer / BodyWeight
+                            TotalDoseToHIHE_CriEffect_NCC_Inh.GILV = AirConc / ChronicREL
                         End If
                         If TotalDoseToHIHE_Pathway_NCC_Inh.REPRODEVEL = True Then
-                            TotalDoseToHIHE_CriEffect_NCC_Inh.REPRODEVEL = GLCStick20Transfer / BodyWeight
+                            TotalDoseToHIHE_CriEffect_NCC_Inh.REPRODEVEL = AirConc / ChronicREL
                         End If
                         If TotalDoseToHIHE_Pathway_NCC_Inh.RESP = True Then
-                            TotalDoseToHIHE_CriEffect_NCC_Inh.RESP = GLCStick20Transfer / BodyWeight
+                            TotalDoseToHIHE_CriEffect_NCC_Inh.RESP = AirConc / ChronicREL
                         End If
                         If TotalDoseToHIHE_Pathway_NCC_Inh.SKIN = True Then
-                            TotalDoseToHIHE_CriEffect_NCC_Inh.SKIN = GLCStick20Transfer / BodyWeight
+                            TotalDoseToHIHE_CriEffect_NCC_Inh.SKIN = AirConc / ChronicREL
                         End If
                         If TotalDoseToHIHE_Pathway_NCC_Inh.EYE = True Then
-                            TotalDoseToHIHE_CriEffect_NCC_Inh.EYE = GLCStick20Transfer / BodyWeight
+                            TotalDoseToHIHE_CriEffect_NCC_Inh.EYE = AirConc / ChronicREL
                         End If
                         If TotalDoseToHIHE_Pathway_NCC_Inh.BONETEETH = True Then
-                            TotalDoseToHIHE_CriEffect_NCC_Inh.BONETEETH = GLCStick20Transfer / BodyWeight
+                            TotalDoseToHIHE_CriEffect_NCC_Inh.BONETEETH = AirConc / ChronicREL
                         End If
                         If TotalDoseToHIHE_Pathway_NCC_Inh.ENDO = True Then
-                            TotalDoseToHIHE_CriEffect_NCC_Inh.ENDO = GLCStick20Transfer / BodyWeight
+                            TotalDoseToHIHE_CriEffect_NCC_Inh.ENDO = AirConc / ChronicREL
                         End If
                         If TotalDoseToHIHE_Pathway_NCC_Inh.BLOOD = True Then
-                            TotalDoseToHIHE_CriEffect_NCC_Inh.BLOOD = GLCStick20Transfer / BodyWeight
+                            TotalDoseToHIHE_CriEffect_NCC_Inh.BLOOD = AirConc / ChronicREL
                         End If
                         If TotalDoseToHIHE_Pathway_NCC_Inh.ODOR = True Then
-                            TotalDoseToHIHE_CriEffect_NCC_Inh.ODOR = GLCStick20Transfer / BodyWeight
+                            TotalDoseToHIHE_CriEffect_NCC_Inh.ODOR = AirConc / ChronicREL
                         End If
                         If TotalDoseToHIHE_Pathway_NCC_Inh.GENERAL = True Then
-                            TotalDoseToHIHE_CriEffect_NCC_Inh.GENERAL = GLCStick20Transfer / BodyWeight
+                            TotalDoseToHIHE_CriEffect_NCC_Inh.GENERAL = AirConc / ChronicREL
                         End If
 
                     End If
@@ -1542,7 +1542,7 @@ Partial Module Main
                         ' argument and minlay as its second, and stores both results. In the
                         ' Derived method the dose columns of the output come from these calls: the
                         ' two top pathways set to "HighEnd" and the rest to "Mean".
-                        With Soil.SoilCalc(FlagTier2, GLCStick20Transfer, Val(rectArrayPol(i + 2, 4)), RecType, CalcMethod, WorkerEF,
+                        With Soil.SoilCalc(FlagTier2, AirConc, Val(rectArrayPol(i + 2, 4)), RecType, CalcMethod, WorkerEF,
                                            SoilMixingRate, Deposition, inlay.Soil, minlay.Soil,
                                            Val(rectArrayPol(i + 2, 74)), Val(rectArrayPol(i + 2, 75)))
                             SoilHEDose = .ChronicDose
@@ -1597,7 +1597,7 @@ Partial Module Main
 
                     'Dermal recalculate for Average Intake
                     If FlagDermal = True Then
-                        With Dermal.DermalCalc(FlagTier2, GLCStick20Transfer, Val(rectArrayPol(i + 2, 4)), RecType, CalcMethod,
+                        With Dermal.DermalCalc(FlagTier2, AirConc, Val(rectArrayPol(i + 2, 4)), RecType, CalcMethod,
                                                SoilMixingRate, Deposition, inlay.Derm, minlay.Derm,
                                                Val(rectArrayPol(i + 2, 74)), Val(rectArrayPol(i + 2, 78)), DermalClimate)
                             DermalHEDose = .ChronicDose
@@ -1765,19 +1765,19 @@ Partial Module Main
 
                         ' The same four crop calls as before, with inlay.Crop and minlay.Crop
                         ' applied to all four parts.
-                        Dim ExposedDose As ExposedRisk = Crops.ExposedCalc(FlagTier2, GLCStick20Transfer, Val(rectArrayPol(i + 2, 4)), RecType, CalcMethod, WorkerEF,
+                        Dim ExposedDose As ExposedRisk = Crops.ExposedCalc(FlagTier2, AirConc, Val(rectArrayPol(i + 2, 4)), RecType, CalcMethod, WorkerEF,
                                                        0.15, Deposition, inlay.Crop, minlay.Crop,
                                                        Val(rectArrayPol(i + 2, 74)), Val(rectArrayPol(i + 2, 75)),
                                                        Val(rectArrayPol(i + 2, 66)), HExposed)
-                        Dim LeafyDose As LeafyRisk = Crops.LeafyCalc(FlagTier2, GLCStick20Transfer, Val(rectArrayPol(i + 2, 4)), RecType, CalcMethod, WorkerEF,
+                        Dim LeafyDose As LeafyRisk = Crops.LeafyCalc(FlagTier2, AirConc, Val(rectArrayPol(i + 2, 4)), RecType, CalcMethod, WorkerEF,
                                                        0.15, Deposition, inlay.Crop, minlay.Crop,
                                                        Val(rectArrayPol(i + 2, 74)), Val(rectArrayPol(i + 2, 75)),
                                                        Val(rectArrayPol(i + 2, 65)), HLeafy)
-                        Dim RootDose As RootRisk = Crops.RootCalc(FlagTier2, GLCStick20Transfer, Val(rectArrayPol(i + 2, 4)), RecType, CalcMethod, WorkerEF,
+                        Dim RootDose As RootRisk = Crops.RootCalc(FlagTier2, AirConc, Val(rectArrayPol(i + 2, 4)), RecType, CalcMethod, WorkerEF,
                                                        0.15, Deposition, inlay.Crop, minlay.Crop,
                                                        Val(rectArrayPol(i + 2, 74)), Val(rectArrayPol(i + 2, 75)),
                                                        Val(rectArrayPol(i + 2, 68)), HRoot)
-                        Dim ProtectedDose As ProtectedRisk = Crops.ProtectedCalc(FlagTier2, GLCStick20Transfer, Val(rectArrayPol(i + 2, 4)), RecType, CalcMethod, WorkerEF,
+                        Dim ProtectedDose As ProtectedRisk = Crops.ProtectedCalc(FlagTier2, AirConc, Val(rectArrayPol(i + 2, 4)), RecType, CalcMethod, WorkerEF,
                                                        0.15, Deposition, inlay.Crop, minlay.Crop,
                                                        Val(rectArrayPol(i + 2, 74)), Val(rectArrayPol(i + 2, 75)),
                                                        Val(rectArrayPol(i + 2, 67)), HProtected)
@@ -1950,7 +1950,7 @@ Partial Module Main
 
                     'Pig recalculate for Average Intake
                     If FlagPig = True Then
-                        With Pork.PorkCalc(FlagTier2, GLCStick20Transfer, WaterConc, Val(rectArrayPol(i + 2, 4)), RecType, CalcMethod, WorkerEF,
+                        With Pork.PorkCalc(FlagTier2, AirConc, WaterConc, Val(rectArrayPol(i + 2, 4)), RecType, CalcMethod, WorkerEF,
                                            0.15, Deposition, inlay.Pig, minlay.Pig,
                                            Val(rectArrayPol(i + 2, 74)), Val(rectArrayPol(i + 2, 75)),
                                            PCWaterSA, PCWaterVolume, PCWaterVolYear, PWaterFraction,
@@ -2011,7 +2011,7 @@ Partial Module Main
 
                     'Chicken recalculate for Average Intake
                     If FlagChicken = True Then
-                        With Poultry.PoultryCalc(FlagTier2, GLCStick20Transfer, WaterConc, Val(rectArrayPol(i + 2, 4)), RecType,
+                        With Poultry.PoultryCalc(FlagTier2, AirConc, WaterConc, Val(rectArrayPol(i + 2, 4)), RecType,
                                                  CalcMethod, WorkerEF, 0.15, Deposition, inlay.Chick, minlay.Chick,
                                                  Val(rectArrayPol(i + 2, 74)), Val(rectArrayPol(i + 2, 75)),
                                                  PCWaterSA, PCWaterVolume, PCWaterVolYear, CWaterFraction,
@@ -2072,7 +2072,7 @@ Partial Module Main
 
                     'Egg recalculate for Average Intake
                     If FlagEgg = True Then
-                        With Eggs.EggsCalc(FlagTier2, GLCStick20Transfer, WaterConc, Val(rectArrayPol(i + 2, 4)), RecType,
+                        With Eggs.EggsCalc(FlagTier2, AirConc, WaterConc, Val(rectArrayPol(i + 2, 4)), RecType,
                                            CalcMethod, WorkerEF, 0.15, Deposition, inlay.Egg, minlay.Egg,
                                            Val(rectArrayPol(i + 2, 74)), Val(rectArrayPol(i + 2, 75)),
                                            PCWaterSA, PCWaterVolume, PCWaterVolYear, EWaterFraction,
@@ -2204,8 +2204,8 @@ Partial Module Main
                     ' Outside the Derived method there is no ranking and no recomputation. The
                     ' organ totals written are those from the single round of calls with
                     ' IntakePercentile.
-                    HE_NCC_Document_ID = "NA"
-                    Avg_NCC_Document_ID = "NA"
+                    SecondDriver = "NA"
+                    ThirdDriver = "NA"
 
                 End If
 
@@ -2238,7 +2238,7 @@ Partial Module Main
                     Format(TotalDoseToHIHE_CriEffect_NCC_Inh.ODOR, "0.0###e+00").ToString & Delimiter & _
                     Format(TotalDoseToHIHE_CriEffect_NCC_Inh.GENERAL, "0.0###e+00").ToString & Delimiter & _
                     "*" & Delimiter & _
-                    Format(GLCStick20Transfer, "0.0###e+00") & Delimiter & _
+                    Format(AirConc, "0.0###e+00") & Delimiter & _
                     Format(SoilHEDose, "0.0###e+00").ToString & Delimiter & _
                     Format(DermalHEDose, "0.0###e+00").ToString & Delimiter & _
                     Format(MMilkHEDose, "0.0###e+00").ToString & Delimiter & _
@@ -2251,8 +2251,8 @@ Partial Module Main
                     Format(ChickenDoseHE, "0.0###e+00").ToString & Delimiter & _
                     Format(EggDoseHE, "0.0###e+00").ToString & Delimiter & _
                     "INHALATION" & Delimiter & _
-                    HE_NCC_Document_ID & Delimiter & _
-                    Avg_NCC_Document_ID & Delimiter & _
+                    SecondDriver & Delimiter & _
+                    ThirdDriver & Delimiter & _
                     Format(PastureConc, "0.0###e+00").ToString & Delimiter & _
                     Format(FishConc, "0.0###e+00").ToString & Delimiter & _
                     Format(WaterConc, "0.0###e+00").ToString
