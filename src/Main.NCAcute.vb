@@ -82,8 +82,8 @@ Partial Module Main
 
         Dim RiskArray(TotalRec - 1, 19) 'Receptor - Polluant combination output array of HIs
         Dim PollName As String
-        Dim dummy As String
-        Dim dummy1 As String
+        Dim PlotLine As String
+        Dim firstChar As String
         Dim NETID As String
         Dim GRP As String
         Dim x As Double
@@ -99,7 +99,7 @@ Partial Module Main
         Dim HIResults As TOHIs
 
         Dim concval As Double
-        Dim tval As Single
+        Dim AcuteREL As Single
 
         ' The pollutant count arrives as text and is converted implicitly. Each pass reads one
         ' pollutant's concentration file.
@@ -115,27 +115,27 @@ Partial Module Main
             Do While SRGLCFile.Peek() >= 0 'loop through concentration file
 
                 buildStr = ""
-                dummy = SRGLCFile.ReadLine
-                dummy1 = Left(dummy, 1)
+                PlotLine = SRGLCFile.ReadLine
+                firstChar = Left(PlotLine, 1)
                 ' A line starting with "*" resets the receptor counter. Each concentration file
                 ' must therefore open with its "*" header block. Without it, numbering continues
                 ' from the previous pollutant's file, and RiskArray rows shift or run past
                 ' TotalRec. Only a leading "*" marks a header; every other line is parsed as a
                 ' data record.
-                If dummy1 = "*" Then
+                If firstChar = "*" Then
                     n = 0
                 End If
 
-                If dummy1 <> "*" Then
+                If firstChar <> "*" Then
                     n = n + 1 'increment Receptor - Polluant combination record counter
                     ' Records are fixed-width: X in columns 1-14, Y in 15-28, concentration in
                     ' 29-42, NETID in 80-87 and GRP in 100-107 (Mid is 1-based). The implicit
                     ' conversion to Double throws on text that is not a number.
-                    concval = Mid(dummy, 29, 14)
-                    NETID = RTrim(Mid(dummy, 80, 8))
-                    x = Left(dummy, 14)
-                    y = Mid(dummy, 15, 14)
-                    GRP = RTrim(Mid(dummy, 100, 8))
+                    concval = Mid(PlotLine, 29, 14)
+                    NETID = RTrim(Mid(PlotLine, 80, 8))
+                    x = Left(PlotLine, 14)
+                    y = Mid(PlotLine, 15, 14)
+                    GRP = RTrim(Mid(PlotLine, 100, 8))
 
                     'concatinate common part of Receptor - Polluant combination output records 
                     buildStr = n.ToString & Comma & NETID & Comma & GRP & Comma & x.ToString & Comma & y.ToString & Comma & concval.ToString & Comma & rectArrayPol(j + 2, 0).ToString & Comma & """" & rectArrayPol(j + 2, 1).ToString & """" & Comma
@@ -221,53 +221,53 @@ Partial Module Main
 
                     'calculate all 14 systemic effects for each Receptor - Polluant combination:
 
-                    tval = Val(rectArrayPol(j + 2, 5))
+                    AcuteREL = Val(rectArrayPol(j + 2, 5))
                     ' The factor comes from column 5 of the pollutant row and is narrowed to
                     ' Single. Val returns 0 for non-numeric text, and Double division by zero
                     ' yields Infinity (or NaN when the concentration is also 0) instead of
                     ' throwing. Only flagged organs are divided; the others stay 0. Example:
                     ' concentration 0.5 over factor 2 gives 0.25, written as 2.5e-01.
                     If concarr.CV Then
-                        HIResults.CV = concval / tval
+                        HIResults.CV = concval / AcuteREL
                     End If
                     If concarr.CNS Then
-                        HIResults.CNS = concval / tval
+                        HIResults.CNS = concval / AcuteREL
                     End If
                     If concarr.IMMUN Then
-                        HIResults.IMMUN = concval / tval
+                        HIResults.IMMUN = concval / AcuteREL
                     End If
                     If concarr.KIDNEY Then
-                        HIResults.KIdnEY = concval / tval
+                        HIResults.KIDNEY = concval / AcuteREL
                     End If
                     If concarr.GILV Then
-                        HIResults.GILV = concval / tval
+                        HIResults.GILV = concval / AcuteREL
                     End If
                     If concarr.REPRODEVEL Then
-                        HIResults.REPRODEVEL = concval / tval
+                        HIResults.REPRODEVEL = concval / AcuteREL
                     End If
                     If concarr.RESP Then
-                        HIResults.RESP = concval / tval
+                        HIResults.RESP = concval / AcuteREL
                     End If
                     If concarr.SKIN Then
-                        HIResults.SKIN = concval / tval
+                        HIResults.SKIN = concval / AcuteREL
                     End If
                     If concarr.EYE Then
-                        HIResults.EYE = concval / tval
+                        HIResults.EYE = concval / AcuteREL
                     End If
                     If concarr.BONETEETH Then
-                        HIResults.BONETEETH = concval / tval
+                        HIResults.BONETEETH = concval / AcuteREL
                     End If
                     If concarr.ENDO Then
-                        HIResults.ENDO = concval / tval
+                        HIResults.ENDO = concval / AcuteREL
                     End If
                     If concarr.BLOOD Then
-                        HIResults.BLOOD = concval / tval
+                        HIResults.BLOOD = concval / AcuteREL
                     End If
                     If concarr.ODOR Then
-                        HIResults.ODOR = concval / tval
+                        HIResults.ODOR = concval / AcuteREL
                     End If
                     If concarr.GENERAL Then
-                        HIResults.GENERAL = concval / tval
+                        HIResults.GENERAL = concval / AcuteREL
                     End If
 
                     'append Receptor - Polluant combination output values to end of BuildStr
@@ -517,7 +517,7 @@ Partial Module Main
         Dim HIResults As TOHIs
 
         Dim concval As Double
-        Dim tval As Single
+        Dim AcuteREL As Single
         Dim buildStr As String
 
         Try
@@ -616,48 +616,48 @@ Partial Module Main
 
                 'calculate all 14 systemic effects for each Receptor - Polluant combination:
 
-                tval = Val(rectArrayPol(n + 2, 5))
+                AcuteREL = Val(rectArrayPol(n + 2, 5))
                 If concarr.CV Then
-                    HIResults.CV = concval / tval
+                    HIResults.CV = concval / AcuteREL
                 End If
                 If concarr.CNS Then
-                    HIResults.CNS = concval / tval
+                    HIResults.CNS = concval / AcuteREL
                 End If
                 If concarr.IMMUN Then
-                    HIResults.IMMUN = concval / tval
+                    HIResults.IMMUN = concval / AcuteREL
                 End If
-                If concarr.KIdnEY Then
-                    HIResults.KIdnEY = concval / tval
+                If concarr.KIDNEY Then
+                    HIResults.KIDNEY = concval / AcuteREL
                 End If
                 If concarr.GILV Then
-                    HIResults.GILV = concval / tval
+                    HIResults.GILV = concval / AcuteREL
                 End If
                 If concarr.REPRODEVEL Then
-                    HIResults.REPRODEVEL = concval / tval
+                    HIResults.REPRODEVEL = concval / AcuteREL
                 End If
                 If concarr.RESP Then
-                    HIResults.RESP = concval / tval
+                    HIResults.RESP = concval / AcuteREL
                 End If
                 If concarr.SKIN Then
-                    HIResults.SKIN = concval / tval
+                    HIResults.SKIN = concval / AcuteREL
                 End If
                 If concarr.EYE Then
-                    HIResults.EYE = concval / tval
+                    HIResults.EYE = concval / AcuteREL
                 End If
                 If concarr.BONETEETH Then
-                    HIResults.BONETEETH = concval / tval
+                    HIResults.BONETEETH = concval / AcuteREL
                 End If
                 If concarr.ENDO Then
-                    HIResults.ENDO = concval / tval
+                    HIResults.ENDO = concval / AcuteREL
                 End If
                 If concarr.BLOOD Then
-                    HIResults.BLOOD = concval / tval
+                    HIResults.BLOOD = concval / AcuteREL
                 End If
                 If concarr.ODOR Then
-                    HIResults.ODOR = concval / tval
+                    HIResults.ODOR = concval / AcuteREL
                 End If
                 If concarr.GENERAL Then
-                    HIResults.GENERAL = concval / tval
+                    HIResults.GENERAL = concval / AcuteREL
                 End If
                 'append Receptor - Polluant combination output values to end of BuildStr
                 Dim PollName As String = "NonCancerAcute" + ScenarioUD
