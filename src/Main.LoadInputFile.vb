@@ -147,7 +147,7 @@ Partial Module Main
                             For currentRowIndex = 0 To EndofPOL
                                 currentRow = MyReader.ReadFields()
                                 For currentFieldIndex = 0 To 4
-                                    rectArrayGLCs(currentRowIndex, currentFieldIndex) = CStr(currentRow(currentFieldIndex))
+                                    rectArrayGLCs(currentRowIndex, currentFieldIndex) = currentRow(currentFieldIndex)
                                 Next
 
                             Next
@@ -190,7 +190,7 @@ Partial Module Main
                         For currentRowIndex = 0 To EndofPOL
                             currentRow = MyReader.ReadFields()
                             For currentFieldIndex = 0 To 96
-                                rectArrayPol(currentRowIndex, currentFieldIndex) = CStr(currentRow(currentFieldIndex))
+                                rectArrayPol(currentRowIndex, currentFieldIndex) = currentRow(currentFieldIndex)
                             Next
                         Next
                     End While
@@ -229,7 +229,7 @@ Partial Module Main
                                 For currentRowIndex = 0 To Popnum
                                     currentRow = MyReader.ReadFields()
                                     For currentFieldIndex = 0 To 4
-                                        rectArrayPathway(currentRowIndex, currentFieldIndex) = CStr(currentRow(currentFieldIndex))
+                                        rectArrayPathway(currentRowIndex, currentFieldIndex) = currentRow(currentFieldIndex)
                                     Next
                                 Next
                             End While
@@ -261,7 +261,7 @@ Partial Module Main
                     currentRow = "0,0,0,0,0"
                     Dim fields As New List(Of String)(currentRow.Split(","c))
                     For currentFieldIndex = 0 To 4
-                        rectArrayPathway(q, currentFieldIndex) = CStr(fields(currentFieldIndex))
+                        rectArrayPathway(q, currentFieldIndex) = fields(currentFieldIndex)
                     Next
                 Next
                 outlog = "Pathway receptors set to 0"
@@ -302,7 +302,7 @@ Partial Module Main
         ' Prefix match on the 34 characters of the marker text, so anything may follow it in
         ' WhatWasChanged. UDDB and the "_NotOfficialHDB" suffix are only ever set here; this
         ' method never clears UDDB.
-        If Left(Tier2WWC.ToString, 34) = "NOT USING OFFICIAL HEALTH DATABASE" Then
+        If Left(Tier2WWC, 34) = "NOT USING OFFICIAL HEALTH DATABASE" Then
             UDDB = True
             outlog = "*!!!Health information was not supplied by the official health database!!!*"
             sboutlog.AppendLine(outlog)
@@ -700,10 +700,9 @@ Partial Module Main
             ' before any calculation runs.
             TotalRec = GetTotalNoReceptor()
 
-            Dim myCasenc = Scenario
             ' A Scenario value matching no case runs no calculation, and the closing message below
             ' still prints.
-            Select Case myCasenc
+            Select Case Scenario
                 Case "Cancer"
                     outlog = "Calculating cancer risk"
                     sboutlog.AppendLine(outlog)
@@ -748,8 +747,7 @@ Partial Module Main
             End Select
 
         Else
-            Dim myCasenn = Scenario
-            Select Case myCasenn
+            Select Case Scenario
                 Case "Cancer"
                     outlog = "Calculating cancer risk"
                     sboutlog.AppendLine(outlog)
