@@ -193,8 +193,8 @@ Module Eggs
             ChronicDose16to70 = BVf * FI16to70 * GRAF * L * 10 ^ -6 * 54 / 70
 
             MMCancerDose = BVf * FIMM * GRAF * L * (EF / 365) * 10 ^ -6
-            Dim MMChronicDoseTP As Double
-            MMChronicDoseTP = BVf * FIMM * GRAF * L * 10 ^ -6
+            Dim MMChronicDose As Double
+            MMChronicDose = BVf * FIMM * GRAF * L * 10 ^ -6
 
             '--- Cancer Dose ---
             Dim Cancer0to2 As Double
@@ -219,7 +219,7 @@ Module Eggs
             result.ChronicDose = ChronicDose0to2 + ChronicDose2to16 + ChronicDose16to70
 
             result.MMCancerDose = MMCancerDose
-            result.MMChronicDose = MMChronicDoseTP
+            result.MMChronicDose = MMChronicDose
 
             If Double.IsNaN(result.Cancer) Then result.Cancer = 0
             If Double.IsNaN(result.ChronicDose) Then result.ChronicDose = 0

@@ -135,8 +135,8 @@ Module Fish
             ChronicDose16to70 = Cw * FI16to70 * 1 * L * 10 ^ -6 * 54 / 70
 
             MMCancerDose = Cw * FIMM * 1 * L * (EF / 365) * 10 ^ -6
-            Dim MMChronicDoseTP As Double
-            MMChronicDoseTP = Cw * FIMM * 1 * L * 10 ^ -6
+            Dim MMChronicDose As Double
+            MMChronicDose = Cw * FIMM * 1 * L * 10 ^ -6
 
             '--- Cancer Dose ---
             Dim Cancer0to2 As Double
@@ -160,7 +160,7 @@ Module Fish
             result.ChronicDose = ChronicDose0to2 + ChronicDose2to16 + ChronicDose16to70
 
             result.MMCancerDose = MMCancerDose
-            result.MMChronicDose = MMChronicDoseTP
+            result.MMChronicDose = MMChronicDose
 
             If Double.IsNaN(result.Cancer) Then result.Cancer = 0
             If Double.IsNaN(result.ChronicDose) Then result.ChronicDose = 0

@@ -9,8 +9,8 @@ Module Inhalation
         Dim Child0to2DBR As Double
         Dim Child2to9DBR As Double
         Dim Child2to16DBR As Double
-        Dim ChildCancer16to30 As Double
-        Dim ADCancer16to70 As Double
+        Dim Adult16to30DBR As Double
+        Dim Adult16to70DBR As Double
         Dim Child3rdTrimCancer As Double
         Dim Child0to2Cancer As Double
         Dim Child2to9Cancer As Double
@@ -31,8 +31,8 @@ Module Inhalation
         Dim Child16to30IR As Single
         Dim Adult16to70IR As Single
         Dim MMChild16to30MMIR As Single
-        Dim MMADult16to70MMIR As Double
-        Dim Child16to30ChronicIR As Double
+        Dim MMCancerDose As Double
+        Dim MMChronicDose As Double
 
         Try
             'Exposure Frequency Calc                        'Worker exposure frequency can be modified for use in non-occupational settings (25% reduction)
@@ -281,13 +281,13 @@ Module Inhalation
             Child0to2DBR = Conc * AdjFactor * Child0to2IR * 1 * (EF / 365) * (1 / 1000000)                 'Timing of Q*/u for average child weighted for 0 to 2 yr. old
             Child2to9DBR = Conc * AdjFactor * Child2to9IR * 1 * (EF / 365) * (1 / 1000000)                 'Timing of Q*/u for average child weighted for 2 to 9 yr. old
             Child2to16DBR = Conc * AdjFactor * Child2to16IR * 1 * (EF / 365) * (1 / 1000000)               'Timing of Q*/u for average child weighted for 2 to 16 yr. old
-            ChildCancer16to30 = Conc * AdjFactor * Child16to30IR * 1 * (EF / 365) * (1 / 1000000)           'Timing of Q*/u for average young adult weighted for 16 to 30 yr. old
-            ADCancer16to70 = Conc * AdjFactor * Adult16to70IR * 1 * (EF / 365) * (1 / 1000000)              'Timing of Q*/u for average adult weighted for 16 to 70 yr. old
+            Adult16to30DBR = Conc * AdjFactor * Child16to30IR * 1 * (EF / 365) * (1 / 1000000)           'Timing of Q*/u for average young adult weighted for 16 to 30 yr. old
+            Adult16to70DBR = Conc * AdjFactor * Adult16to70IR * 1 * (EF / 365) * (1 / 1000000)              'Timing of Q*/u for average adult weighted for 16 to 70 yr. old
             'Individual components for Multimetal Chems
-            MMADult16to70MMIR = Conc * MMChild16to30MMIR * 1 * (EF / 365) * (1 / 1000000)                   'No weighting applied. Center or 16-70 year old age group = 30 year old
+            MMCancerDose = Conc * MMChild16to30MMIR * 1 * (EF / 365) * (1 / 1000000)                   'No weighting applied. Center or 16-70 year old age group = 30 year old
             ' The chronic multimetal dose also leaves out EF, so it assumes exposure on every day
             ' of the year.
-            Child16to30ChronicIR = Conc * MMChild16to30MMIR * 1 * (1 / 1000000)                               'No weighting applied. Center or 2-16 year old age group = 9 year old
+            MMChronicDose = Conc * MMChild16to30MMIR * 1 * (1 / 1000000)                               'No weighting applied. Center or 2-16 year old age group = 9 year old
 
             'Calculate 30 yr Inhalation Dose in mg/m3*day
             'Inhalation Dose (mg/m3-day) = Conc(ug/m3) * IR(m3/hr) * Fraction of time at home * AT * % of time spent per location * EF(350 days) * EL (30yr)* 1e-3 mg/ug
@@ -300,11 +300,11 @@ Module Inhalation
             Child0to2Cancer = Child0to2DBR * CPF * 10 * ged0to2 / 70 * Child0to2FAH
             Child2to9Cancer = Child2to9DBR * CPF * 3 * ged2to9 / 70 * Child2to9FAH
             Child2to16Cancer = Child2to16DBR * CPF * 3 * ged2to16 / 70 * Child2to16FAH
-            Adult16to30Cancer = ChildCancer16to30 * CPF * 1 * ged16to30 / 70 * Adult16to30FAH
-            Adult16to70Cancer = ADCancer16to70 * CPF * 1 * ged16to70 / 70 * Adult16to70FAH
+            Adult16to30Cancer = Adult16to30DBR * CPF * 1 * ged16to30 / 70 * Adult16to30FAH
+            Adult16to70Cancer = Adult16to70DBR * CPF * 1 * ged16to70 / 70 * Adult16to70FAH
             InhDose.Cancer = Child3rdTrimCancer + Child0to2Cancer + Child2to9Cancer + Child2to16Cancer + Adult16to30Cancer + Adult16to70Cancer
-            InhDose.MMCancerDose = MMADult16to70MMIR
-            InhDose.MMChronicDose = Child16to30ChronicIR
+            InhDose.MMCancerDose = MMCancerDose
+            InhDose.MMChronicDose = MMChronicDose
 
             'Correct for NaN
             If Double.IsNaN(InhDose.Cancer) = True Then InhDose.Cancer = 0
