@@ -97,8 +97,8 @@ Partial Module Main
                 ' passes from one record to the next.
                 Dim TotalDose As Double
                 Dim SecondDriver, ThirdDriver As String
-                Dim inlay As DIntakeP
-                Dim minlay As MDIntakeP
+                Dim DIntake As DIntakeP
+                Dim MMIntake As MDIntakeP
                 Dim TotalDoseToHIHE_Pathway_NCC_Inh As TOHQinh
                 Dim TotalDoseToHIHE_Pathway_NCC_Derm As TOHQoral
                 Dim TotalDoseToHIHE_CriEffect_NCC_Inh As TOHIs
@@ -1053,7 +1053,7 @@ Partial Module Main
 
                     ' This ranking runs only in the Derived method, with mother's milk on and a
                     ' nonzero first milk dose. It ranks the ten non-inhalation pathways by their
-                    ' mean doses and sets the top two to "HighEnd" in minlay. It then recomputes
+                    ' mean doses and sets the top two to "HighEnd" in MMIntake. It then recomputes
                     ' every enabled mean dose with those settings and recomputes MMilkHEDose. Only
                     ' the mean doses and MMilkHEDose change in this block. The high-end dose
                     ' variables keep their values from the calls above, and those are the values
@@ -1118,117 +1118,117 @@ Partial Module Main
                             s2 = CStr(sort2.GetByIndex(n - 2))
                         End If
 
-                        minlay.Inh = "HighEnd"
-                        minlay.Soil = "Mean"
-                        minlay.Derm = "Mean"
-                        minlay.Water = "Mean"
-                        minlay.Fish = "Mean"
-                        minlay.Crop = "Mean"
-                        minlay.Beef = "Mean"
-                        minlay.Dairy = "Mean"
-                        minlay.Pig = "Mean"
-                        minlay.Chick = "Mean"
-                        minlay.Egg = "Mean"
+                        MMIntake.Inh = "HighEnd"
+                        MMIntake.Soil = "Mean"
+                        MMIntake.Derm = "Mean"
+                        MMIntake.Water = "Mean"
+                        MMIntake.Fish = "Mean"
+                        MMIntake.Crop = "Mean"
+                        MMIntake.Beef = "Mean"
+                        MMIntake.Dairy = "Mean"
+                        MMIntake.Pig = "Mean"
+                        MMIntake.Chick = "Mean"
+                        MMIntake.Egg = "Mean"
 
                         ' An empty s1 or s2 matches no pathway name, so with fewer than two
                         ' nonzero mean doses fewer entries are raised.
                         If s1 = "SOIL" Or s2 = "SOIL" Then
-                            minlay.Soil = "HighEnd"
+                            MMIntake.Soil = "HighEnd"
                         End If
 
                         If s1 = "DERMAL" Or s2 = "DERMAL" Then
-                            minlay.Derm = "HighEnd"
+                            MMIntake.Derm = "HighEnd"
                         End If
 
                         If s1 = "WATER" Or s2 = "WATER" Then
-                            minlay.Water = "HighEnd"
+                            MMIntake.Water = "HighEnd"
                         End If
 
                         If s1 = "FISH" Or s2 = "FISH" Then
-                            minlay.Fish = "HighEnd"
+                            MMIntake.Fish = "HighEnd"
                         End If
 
                         If s1 = "CROP" Or s2 = "CROP" Then
-                            minlay.Crop = "HighEnd"
+                            MMIntake.Crop = "HighEnd"
                         End If
 
                         If s1 = "BEEF" Or s2 = "BEEF" Then
-                            minlay.Beef = "HighEnd"
+                            MMIntake.Beef = "HighEnd"
                         End If
 
                         If s1 = "DAIRY" Or s2 = "DAIRY" Then
-                            minlay.Dairy = "HighEnd"
+                            MMIntake.Dairy = "HighEnd"
                         End If
 
                         If s1 = "PIG" Or s2 = "PIG" Then
-                            minlay.Pig = "HighEnd"
+                            MMIntake.Pig = "HighEnd"
                         End If
 
                         If s1 = "CHICKEN" Or s2 = "CHICKEN" Then
-                            minlay.Chick = "HighEnd"
+                            MMIntake.Chick = "HighEnd"
                         End If
 
                         If s1 = "EGG" Or s2 = "EGG" Then
-                            minlay.Egg = "HighEnd"
+                            MMIntake.Egg = "HighEnd"
                         End If
 
                         If FlagInh = True Then
                             ' In this recomputation only MMChronicDose is read. The first
                             ' percentile argument stays IntakePercentile and only the second takes
-                            ' the minlay setting. The new InhMeanDose is used by the milk call at
+                            ' the MMIntake setting. The new InhMeanDose is used by the milk call at
                             ' the end of this block. The organ totals are not touched anywhere in
                             ' this block.
                             InhMeanDose =
                                 Inhalation.InhalationCalc(FlagTier2, AirConc, GLCAdjFactor, Val(rectArrayPol(i + 2, 3)), RecType,
-                                                          CalcMethod, WorkerEF, DBRType1, IntakePercentile, minlay.Inh, FlagFAH3rdTrito16, FlagFAH16to70).MMChronicDose
+                                                          CalcMethod, WorkerEF, DBRType1, IntakePercentile, MMIntake.Inh, FlagFAH3rdTrito16, FlagFAH16to70).MMChronicDose
                         End If
 
                         If FlagSoil = True Then
                             SoilMeanDose =
                                 Soil.SoilCalc(FlagTier2, AirConc, Val(rectArrayPol(i + 2, 4)), RecType, CalcMethod, WorkerEF,
-                                              SoilMixingRate, Deposition, IntakePercentile, minlay.Soil,
+                                              SoilMixingRate, Deposition, IntakePercentile, MMIntake.Soil,
                                               Val(rectArrayPol(i + 2, 74)), Val(rectArrayPol(i + 2, 75))).MMChronicDose
                         End If
 
                         If FlagDermal = True Then
                             DermalMeanDose =
                                 Dermal.DermalCalc(FlagTier2, AirConc, Val(rectArrayPol(i + 2, 4)), RecType,
-                                                  CalcMethod, SoilMixingRate, Deposition, IntakePercentile, minlay.Derm,
+                                                  CalcMethod, SoilMixingRate, Deposition, IntakePercentile, MMIntake.Derm,
                                                   Val(rectArrayPol(i + 2, 74)), Val(rectArrayPol(i + 2, 78)), DermalClimate).MMChronicDose
                         End If
 
                         If FlagWater = True Then
                             WaterMeanDose =
                                 Water.WaterCalc(FlagTier2, WaterConc, Val(rectArrayPol(i + 2, 4)), RecType, CalcMethod, WorkerEF,
-                                                Deposition, IntakePercentile, minlay.Water,
+                                                Deposition, IntakePercentile, MMIntake.Water,
                                                 HWaterSA, HWaterVolume, HWaterVolYear, HWaterFraction).MMChronicDose
                         End If
 
                         If FlagFish = True Then
                             FishMeanDose =
                                 Fish.FishCalc(FlagTier2, FishConc, Val(rectArrayPol(i + 2, 4)), RecType, CalcMethod, WorkerEF,
-                                              Deposition, IntakePercentile, minlay.Fish, FWaterSA,
+                                              Deposition, IntakePercentile, MMIntake.Fish, FWaterSA,
                                               FWaterVolume, FWaterVolYear, FWaterFraction, Val(rectArrayPol(i + 2, 76))).MMChronicDose
                         End If
 
-                        ' All four crop parts take the single minlay.Crop setting, so they are
+                        ' All four crop parts take the single MMIntake.Crop setting, so they are
                         ' raised or kept together.
                         If FlagCrop = True Then
                             CropDoseMean =
                                 Crops.ExposedCalc(FlagTier2, AirConc, Val(rectArrayPol(i + 2, 4)), RecType,
-                                                  CalcMethod, WorkerEF, 0.15, Deposition, IntakePercentile, minlay.Crop,
+                                                  CalcMethod, WorkerEF, 0.15, Deposition, IntakePercentile, MMIntake.Crop,
                                                   Val(rectArrayPol(i + 2, 74)), Val(rectArrayPol(i + 2, 75)),
                                                   Val(rectArrayPol(i + 2, 66)),
                                                   HExposed).MMChronicDose + Crops.LeafyCalc(FlagTier2, AirConc, Val(rectArrayPol(i + 2, 4)), RecType,
-                                                  CalcMethod, WorkerEF, 0.15, Deposition, IntakePercentile, minlay.Crop,
+                                                  CalcMethod, WorkerEF, 0.15, Deposition, IntakePercentile, MMIntake.Crop,
                                                   Val(rectArrayPol(i + 2, 74)), Val(rectArrayPol(i + 2, 75)),
                                                   Val(rectArrayPol(i + 2, 65)),
                                                   HLeafy).MMChronicDose + Crops.RootCalc(FlagTier2, AirConc, Val(rectArrayPol(i + 2, 4)), RecType,
-                                                  CalcMethod, WorkerEF, 0.15, Deposition, IntakePercentile, minlay.Crop,
+                                                  CalcMethod, WorkerEF, 0.15, Deposition, IntakePercentile, MMIntake.Crop,
                                                   Val(rectArrayPol(i + 2, 74)), Val(rectArrayPol(i + 2, 75)),
                                                   Val(rectArrayPol(i + 2, 68)),
                                                   HRoot).MMChronicDose + Crops.ProtectedCalc(FlagTier2, AirConc, Val(rectArrayPol(i + 2, 4)), RecType,
-                                                  CalcMethod, WorkerEF, 0.15, Deposition, IntakePercentile, minlay.Crop,
+                                                  CalcMethod, WorkerEF, 0.15, Deposition, IntakePercentile, MMIntake.Crop,
                                                   Val(rectArrayPol(i + 2, 74)), Val(rectArrayPol(i + 2, 75)),
                                                   Val(rectArrayPol(i + 2, 67)),
                                                   HProtected).MMChronicDose
@@ -1238,7 +1238,7 @@ Partial Module Main
                             BeefDoseMean =
                                 Beef.BeefCalc(FlagTier2, PastureConc, WaterConc, Val(rectArrayPol(i + 2, 4)), RecType,
                                               CalcMethod, WorkerEF, 0.15, Deposition, IntakePercentile,
-                                              minlay.Beef, Val(rectArrayPol(i + 2, 74)), Val(rectArrayPol(i + 2, 75)),
+                                              MMIntake.Beef, Val(rectArrayPol(i + 2, 74)), Val(rectArrayPol(i + 2, 75)),
                                               BDWaterSA, BDWaterVolume, BDWaterVolYear, BWaterFraction, 0, BGrazingFraction,
                                               HBeef, Val(rectArrayPol(i + 2, 65)), Val(rectArrayPol(i + 2, 72))).MMChronicDose
                         End If
@@ -1246,7 +1246,7 @@ Partial Module Main
                         If FlagDairy = True Then
                             DairyDoseMean =
                                 Dairy.DairyCalc(FlagTier2, PastureConc, WaterConc, Val(rectArrayPol(i + 2, 4)), RecType,
-                                                CalcMethod, WorkerEF, 0.15, Deposition, IntakePercentile, minlay.Dairy,
+                                                CalcMethod, WorkerEF, 0.15, Deposition, IntakePercentile, MMIntake.Dairy,
                                                 Val(rectArrayPol(i + 2, 74)), Val(rectArrayPol(i + 2, 75)),
                                                 BDWaterSA, BDWaterVolume, BDWaterVolYear, BWaterFraction, 0, DGrazingFraction,
                                                 HDairy, Val(rectArrayPol(i + 2, 65)), Val(rectArrayPol(i + 2, 69))).MMChronicDose
@@ -1255,7 +1255,7 @@ Partial Module Main
                         If FlagPig = True Then
                             PigDoseMean =
                                 Pork.PorkCalc(FlagTier2, AirConc, WaterConc, Val(rectArrayPol(i + 2, 4)), RecType,
-                                              CalcMethod, WorkerEF, 0.15, Deposition, IntakePercentile, minlay.Pig,
+                                              CalcMethod, WorkerEF, 0.15, Deposition, IntakePercentile, MMIntake.Pig,
                                               Val(rectArrayPol(i + 2, 74)), Val(rectArrayPol(i + 2, 75)),
                                               PCWaterSA, PCWaterVolume, PCWaterVolYear, PWaterFraction, PFOnsiteFeed,
                                               PFGround, HPork, Val(rectArrayPol(i + 2, 73)), Val(rectArrayPol(i + 2, 65)),
@@ -1267,7 +1267,7 @@ Partial Module Main
                         If FlagChicken = True Then
                             ChickenDoseMean =
                                 Poultry.PoultryCalc(FlagTier2, AirConc, WaterConc, Val(rectArrayPol(i + 2, 4)), RecType,
-                                                    CalcMethod, WorkerEF, 0.15, Deposition, IntakePercentile, minlay.Chick,
+                                                    CalcMethod, WorkerEF, 0.15, Deposition, IntakePercentile, MMIntake.Chick,
                                                     Val(rectArrayPol(i + 2, 74)), Val(rectArrayPol(i + 2, 75)),
                                                     PCWaterSA, PCWaterVolume, PCWaterVolYear, CWaterFraction, CFOnsiteFeed,
                                                     CFGround, HPoultry, Val(rectArrayPol(i + 2, 71)), Val(rectArrayPol(i + 2, 65)),
@@ -1279,7 +1279,7 @@ Partial Module Main
                         If FlagEgg = True Then
                             EggDoseMean =
                                 Eggs.EggsCalc(FlagTier2, AirConc, WaterConc, Val(rectArrayPol(i + 2, 4)), RecType,
-                                              CalcMethod, WorkerEF, 0.15, Deposition, IntakePercentile, minlay.Egg,
+                                              CalcMethod, WorkerEF, 0.15, Deposition, IntakePercentile, MMIntake.Egg,
                                               Val(rectArrayPol(i + 2, 74)), Val(rectArrayPol(i + 2, 75)),
                                               PCWaterSA, PCWaterVolume, PCWaterVolYear, EWaterFraction, EFOnsiteFeed,
                                               EFGround, HEggs, Val(rectArrayPol(i + 2, 70)), Val(rectArrayPol(i + 2, 65)),
@@ -1291,7 +1291,7 @@ Partial Module Main
                         If FlagMMother = True Then
 
                             ' Same sum as before the ranking, now over the mean doses recomputed
-                            ' with the minlay settings.
+                            ' with the MMIntake settings.
                             TotalDose = SoilMeanDose +
                                         DermalMeanDose +
                                         WaterMeanDose +
@@ -1311,21 +1311,21 @@ Partial Module Main
                         End If
 
                     Else
-                        ' Without the mean-dose ranking, every minlay entry is "Mean", inhalation
-                        ' included, whereas the ranked branch sets minlay.Inh to "HighEnd". These
+                        ' Without the mean-dose ranking, every MMIntake entry is "Mean", inhalation
+                        ' included, whereas the ranked branch sets MMIntake.Inh to "HighEnd". These
                         ' settings drive the mean doses of the final recomputation below, and
                         ' through them the TotalDose handed to the last milk call.
-                        minlay.Inh = "Mean"
-                        minlay.Soil = "Mean"
-                        minlay.Derm = "Mean"
-                        minlay.Water = "Mean"
-                        minlay.Fish = "Mean"
-                        minlay.Crop = "Mean"
-                        minlay.Beef = "Mean"
-                        minlay.Dairy = "Mean"
-                        minlay.Pig = "Mean"
-                        minlay.Chick = "Mean"
-                        minlay.Egg = "Mean"
+                        MMIntake.Inh = "Mean"
+                        MMIntake.Soil = "Mean"
+                        MMIntake.Derm = "Mean"
+                        MMIntake.Water = "Mean"
+                        MMIntake.Fish = "Mean"
+                        MMIntake.Crop = "Mean"
+                        MMIntake.Beef = "Mean"
+                        MMIntake.Dairy = "Mean"
+                        MMIntake.Pig = "Mean"
+                        MMIntake.Chick = "Mean"
+                        MMIntake.Egg = "Mean"
                     End If
 
                     'Rank pathways by high end dose
@@ -1400,66 +1400,66 @@ Partial Module Main
                     SecondDriver = t1
                     ThirdDriver = t2
 
-                    ' inlay drives the high-end side of the final recomputation. Inhalation is
+                    ' DIntake drives the high-end side of the final recomputation. Inhalation is
                     ' always "HighEnd", the pathways named by t1 and t2 are raised to "HighEnd",
                     ' and all others stay "Mean". An empty t1 or t2 matches no name, so with fewer
                     ' than two ranked pathways fewer entries are raised. MMilk has an entry here
-                    ' but not in minlay.
-                    inlay.Inh = "HighEnd"
-                    inlay.Soil = "Mean"
-                    inlay.Derm = "Mean"
-                    inlay.Water = "Mean"
-                    inlay.Fish = "Mean"
-                    inlay.Crop = "Mean"
-                    inlay.Beef = "Mean"
-                    inlay.Dairy = "Mean"
-                    inlay.Pig = "Mean"
-                    inlay.Chick = "Mean"
-                    inlay.Egg = "Mean"
-                    inlay.MMilk = "Mean"
+                    ' but not in MMIntake.
+                    DIntake.Inh = "HighEnd"
+                    DIntake.Soil = "Mean"
+                    DIntake.Derm = "Mean"
+                    DIntake.Water = "Mean"
+                    DIntake.Fish = "Mean"
+                    DIntake.Crop = "Mean"
+                    DIntake.Beef = "Mean"
+                    DIntake.Dairy = "Mean"
+                    DIntake.Pig = "Mean"
+                    DIntake.Chick = "Mean"
+                    DIntake.Egg = "Mean"
+                    DIntake.MMilk = "Mean"
 
                     If t1 = "SOIL" Or t2 = "SOIL" Then
-                        inlay.Soil = "HighEnd"
+                        DIntake.Soil = "HighEnd"
                     End If
 
                     If t1 = "DERMAL" Or t2 = "DERMAL" Then
-                        inlay.Derm = "HighEnd"
+                        DIntake.Derm = "HighEnd"
                     End If
 
                     If t1 = "WATER" Or t2 = "WATER" Then
-                        inlay.Water = "HighEnd"
+                        DIntake.Water = "HighEnd"
                     End If
 
                     If t1 = "FISH" Or t2 = "FISH" Then
-                        inlay.Fish = "HighEnd"
+                        DIntake.Fish = "HighEnd"
                     End If
 
                     If t1 = "CROP" Or t2 = "CROP" Then
-                        inlay.Crop = "HighEnd"
+                        DIntake.Crop = "HighEnd"
                     End If
 
                     If t1 = "BEEF" Or t2 = "BEEF" Then
-                        inlay.Beef = "HighEnd"
+                        DIntake.Beef = "HighEnd"
                     End If
 
                     If t1 = "DAIRY" Or t2 = "DAIRY" Then
-                        inlay.Dairy = "HighEnd"
+                        DIntake.Dairy = "HighEnd"
                     End If
 
                     If t1 = "PIG" Or t2 = "PIG" Then
-                        inlay.Pig = "HighEnd"
+                        DIntake.Pig = "HighEnd"
                     End If
 
                     If t1 = "CHICKEN" Or t2 = "CHICKEN" Then
-                        inlay.Chick = "HighEnd"
+                        DIntake.Chick = "HighEnd"
                     End If
 
                     If t1 = "EGG" Or t2 = "EGG" Then
-                        inlay.Egg = "HighEnd"
+                        DIntake.Egg = "HighEnd"
                     End If
 
                     If t1 = "MMILK" Or t2 = "MMILK" Then
-                        inlay.MMilk = "HighEnd"
+                        DIntake.MMilk = "HighEnd"
                     End If
 
                     'Initialize sum variable for case where avaerage of cumulative number is greater than high end of cumulative number
@@ -1482,14 +1482,14 @@ Partial Module Main
                     If FlagInh = True Then
 
                         ' The organ totals were zeroed just above. Everything from here on
-                        ' rebuilds them with the inlay and minlay settings, so the totals from the
+                        ' rebuilds them with the DIntake and MMIntake settings, so the totals from the
                         ' calls before the ranking never reach the file in the Derived method.
                         ' Inhalation still assigns rather than adds, so it still has to run first.
                         ' InhMeanDose is refreshed here because the milk call at the end of this
                         ' pass reads it.
                         InhMeanDose =
                             Inhalation.InhalationCalc(FlagTier2, AirConc, GLCAdjFactor, Val(rectArrayPol(i + 2, 3)), RecType,
-                                                      CalcMethod, WorkerEF, DBRType1, inlay.Inh, minlay.Inh, FlagFAH3rdTrito16, FlagFAH16to70).MMChronicDose
+                                                      CalcMethod, WorkerEF, DBRType1, DIntake.Inh, MMIntake.Inh, FlagFAH3rdTrito16, FlagFAH16to70).MMChronicDose
 
                         If TotalDoseToHIHE_Pathway_NCC_Inh.CV = True Then
                             TotalDoseToHIHE_CriEffect_NCC_Inh.CV = AirConc / ChronicREL
@@ -1538,12 +1538,12 @@ Partial Module Main
 
                     'Soil recalculate for Average Intake
                     If FlagSoil = True Then
-                        ' From here on, each pathway call passes inlay as its first percentile
-                        ' argument and minlay as its second, and stores both results. In the
+                        ' From here on, each pathway call passes DIntake as its first percentile
+                        ' argument and MMIntake as its second, and stores both results. In the
                         ' Derived method the dose columns of the output come from these calls: the
                         ' two top pathways set to "HighEnd" and the rest to "Mean".
                         With Soil.SoilCalc(FlagTier2, AirConc, Val(rectArrayPol(i + 2, 4)), RecType, CalcMethod, WorkerEF,
-                                           SoilMixingRate, Deposition, inlay.Soil, minlay.Soil,
+                                           SoilMixingRate, Deposition, DIntake.Soil, MMIntake.Soil,
                                            Val(rectArrayPol(i + 2, 74)), Val(rectArrayPol(i + 2, 75)))
                             SoilHEDose = .ChronicDose
                             SoilMeanDose = .MMChronicDose
@@ -1598,7 +1598,7 @@ Partial Module Main
                     'Dermal recalculate for Average Intake
                     If FlagDermal = True Then
                         With Dermal.DermalCalc(FlagTier2, AirConc, Val(rectArrayPol(i + 2, 4)), RecType, CalcMethod,
-                                               SoilMixingRate, Deposition, inlay.Derm, minlay.Derm,
+                                               SoilMixingRate, Deposition, DIntake.Derm, MMIntake.Derm,
                                                Val(rectArrayPol(i + 2, 74)), Val(rectArrayPol(i + 2, 78)), DermalClimate)
                             DermalHEDose = .ChronicDose
                             DermalMeanDose = .MMChronicDose
@@ -1653,7 +1653,7 @@ Partial Module Main
                     'Water recalculate for Average Intake
                     If FlagWater = True Then
                         With Water.WaterCalc(FlagTier2, WaterConc, Val(rectArrayPol(i + 2, 4)), RecType, CalcMethod, WorkerEF,
-                                             Deposition, inlay.Water, minlay.Water,
+                                             Deposition, DIntake.Water, MMIntake.Water,
                                              HWaterSA, HWaterVolume, HWaterVolYear, HWaterFraction)
                             WaterHEDose = .ChronicDose
                             WaterMeanDose = .MMChronicDose
@@ -1708,7 +1708,7 @@ Partial Module Main
                     'Fish recalculate for Average Intake
                     If FlagFish = True Then
                         With Fish.FishCalc(FlagTier2, FishConc, Val(rectArrayPol(i + 2, 4)), RecType, CalcMethod, WorkerEF,
-                                           Deposition, inlay.Fish, minlay.Fish,
+                                           Deposition, DIntake.Fish, MMIntake.Fish,
                                            FWaterSA, FWaterVolume, FWaterVolYear, FWaterFraction, Val(rectArrayPol(i + 2, 76)))
                             FishHEDose = .ChronicDose
                             FishMeanDose = .MMChronicDose
@@ -1763,22 +1763,22 @@ Partial Module Main
                     'Crop recalculate for Average Intake
                     If FlagCrop = True Then
 
-                        ' The same four crop calls as before, with inlay.Crop and minlay.Crop
+                        ' The same four crop calls as before, with DIntake.Crop and MMIntake.Crop
                         ' applied to all four parts.
                         Dim ExposedDose As ExposedRisk = Crops.ExposedCalc(FlagTier2, AirConc, Val(rectArrayPol(i + 2, 4)), RecType, CalcMethod, WorkerEF,
-                                                       0.15, Deposition, inlay.Crop, minlay.Crop,
+                                                       0.15, Deposition, DIntake.Crop, MMIntake.Crop,
                                                        Val(rectArrayPol(i + 2, 74)), Val(rectArrayPol(i + 2, 75)),
                                                        Val(rectArrayPol(i + 2, 66)), HExposed)
                         Dim LeafyDose As LeafyRisk = Crops.LeafyCalc(FlagTier2, AirConc, Val(rectArrayPol(i + 2, 4)), RecType, CalcMethod, WorkerEF,
-                                                       0.15, Deposition, inlay.Crop, minlay.Crop,
+                                                       0.15, Deposition, DIntake.Crop, MMIntake.Crop,
                                                        Val(rectArrayPol(i + 2, 74)), Val(rectArrayPol(i + 2, 75)),
                                                        Val(rectArrayPol(i + 2, 65)), HLeafy)
                         Dim RootDose As RootRisk = Crops.RootCalc(FlagTier2, AirConc, Val(rectArrayPol(i + 2, 4)), RecType, CalcMethod, WorkerEF,
-                                                       0.15, Deposition, inlay.Crop, minlay.Crop,
+                                                       0.15, Deposition, DIntake.Crop, MMIntake.Crop,
                                                        Val(rectArrayPol(i + 2, 74)), Val(rectArrayPol(i + 2, 75)),
                                                        Val(rectArrayPol(i + 2, 68)), HRoot)
                         Dim ProtectedDose As ProtectedRisk = Crops.ProtectedCalc(FlagTier2, AirConc, Val(rectArrayPol(i + 2, 4)), RecType, CalcMethod, WorkerEF,
-                                                       0.15, Deposition, inlay.Crop, minlay.Crop,
+                                                       0.15, Deposition, DIntake.Crop, MMIntake.Crop,
                                                        Val(rectArrayPol(i + 2, 74)), Val(rectArrayPol(i + 2, 75)),
                                                        Val(rectArrayPol(i + 2, 67)), HProtected)
 
@@ -1837,7 +1837,7 @@ Partial Module Main
                     If FlagBeef = True Then
 
                         With Beef.BeefCalc(FlagTier2, PastureConc, WaterConc, Val(rectArrayPol(i + 2, 4)), RecType, CalcMethod, WorkerEF,
-                                           0.15, Deposition, inlay.Beef, minlay.Beef,
+                                           0.15, Deposition, DIntake.Beef, MMIntake.Beef,
                                            Val(rectArrayPol(i + 2, 74)), Val(rectArrayPol(i + 2, 75)),
                                            BDWaterSA, BDWaterVolume, BDWaterVolYear, BWaterFraction, 0, BGrazingFraction,
                                            HBeef, Val(rectArrayPol(i + 2, 65)), Val(rectArrayPol(i + 2, 72)))
@@ -1894,7 +1894,7 @@ Partial Module Main
                     'Dairy recalculate for Average Intake
                     If FlagDairy = True Then
                         With Dairy.DairyCalc(FlagTier2, PastureConc, WaterConc, Val(rectArrayPol(i + 2, 4)), RecType,
-                                             CalcMethod, WorkerEF, 0.15, Deposition, inlay.Dairy, minlay.Dairy,
+                                             CalcMethod, WorkerEF, 0.15, Deposition, DIntake.Dairy, MMIntake.Dairy,
                                              Val(rectArrayPol(i + 2, 74)), Val(rectArrayPol(i + 2, 75)),
                                              BDWaterSA, BDWaterVolume, BDWaterVolYear, BWaterFraction, 0, DGrazingFraction,
                                              HDairy, Val(rectArrayPol(i + 2, 65)), Val(rectArrayPol(i + 2, 69)))
@@ -1951,7 +1951,7 @@ Partial Module Main
                     'Pig recalculate for Average Intake
                     If FlagPig = True Then
                         With Pork.PorkCalc(FlagTier2, AirConc, WaterConc, Val(rectArrayPol(i + 2, 4)), RecType, CalcMethod, WorkerEF,
-                                           0.15, Deposition, inlay.Pig, minlay.Pig,
+                                           0.15, Deposition, DIntake.Pig, MMIntake.Pig,
                                            Val(rectArrayPol(i + 2, 74)), Val(rectArrayPol(i + 2, 75)),
                                            PCWaterSA, PCWaterVolume, PCWaterVolYear, PWaterFraction,
                                            PFOnsiteFeed, PFGround, HPork, Val(rectArrayPol(i + 2, 73)),
@@ -2012,7 +2012,7 @@ Partial Module Main
                     'Chicken recalculate for Average Intake
                     If FlagChicken = True Then
                         With Poultry.PoultryCalc(FlagTier2, AirConc, WaterConc, Val(rectArrayPol(i + 2, 4)), RecType,
-                                                 CalcMethod, WorkerEF, 0.15, Deposition, inlay.Chick, minlay.Chick,
+                                                 CalcMethod, WorkerEF, 0.15, Deposition, DIntake.Chick, MMIntake.Chick,
                                                  Val(rectArrayPol(i + 2, 74)), Val(rectArrayPol(i + 2, 75)),
                                                  PCWaterSA, PCWaterVolume, PCWaterVolYear, CWaterFraction,
                                                  CFOnsiteFeed, CFGround, HPoultry, Val(rectArrayPol(i + 2, 71)),
@@ -2073,7 +2073,7 @@ Partial Module Main
                     'Egg recalculate for Average Intake
                     If FlagEgg = True Then
                         With Eggs.EggsCalc(FlagTier2, AirConc, WaterConc, Val(rectArrayPol(i + 2, 4)), RecType,
-                                           CalcMethod, WorkerEF, 0.15, Deposition, inlay.Egg, minlay.Egg,
+                                           CalcMethod, WorkerEF, 0.15, Deposition, DIntake.Egg, MMIntake.Egg,
                                            Val(rectArrayPol(i + 2, 74)), Val(rectArrayPol(i + 2, 75)),
                                            PCWaterSA, PCWaterVolume, PCWaterVolYear, EWaterFraction,
                                            EFOnsiteFeed, EFGround, HEggs, Val(rectArrayPol(i + 2, 70)),
@@ -2135,7 +2135,7 @@ Partial Module Main
                     If FlagMMother = True Then
 
                         ' TotalDose is rebuilt from the mean doses of this final pass, so the
-                        ' minlay settings are what reach the milk calculation. This block must
+                        ' MMIntake settings are what reach the milk calculation. This block must
                         ' stay after every other pathway of the pass.
                         TotalDose = SoilMeanDose +
                                     DermalMeanDose +
@@ -2148,10 +2148,10 @@ Partial Module Main
                                     ChickenDoseMean +
                                     EggDoseMean
 
-                        ' The percentile argument here is inlay.MMilk, which is "HighEnd" only
+                        ' The percentile argument here is DIntake.MMilk, which is "HighEnd" only
                         ' when MMILK ranked in the top two. The earlier milk calls pass
                         ' IntakePercentile instead.
-                        MMilkHEDose = MMother.MMotherChronicCalc(CalcMethod, inlay.MMilk, Val(rectArrayPol(i + 2, 94)), Val(rectArrayPol(i + 2, 95)), InhMeanDose, TotalDose)
+                        MMilkHEDose = MMother.MMotherChronicCalc(CalcMethod, DIntake.MMilk, Val(rectArrayPol(i + 2, 94)), Val(rectArrayPol(i + 2, 95)), InhMeanDose, TotalDose)
 
                         'Get dose from the last pathway
                         If TotalDoseToHIHE_Pathway_NCC_Derm.CV = True Then
