@@ -144,7 +144,7 @@ Public Sub NCChronic8HrCalculateRiskAERMOD()
                         ' cannot read, and Double division by zero gives Infinity or NaN rather
                         ' than an exception. Example: conc 2.0, REL8Hr 0.5, GLCAdjFactor 1 gives
                         ' 4.0, written as 4.0e+00.
-                        Dim REL8Hr As Single = CSng(Val(rectArrayPol(I + 2, 79)))
+                        Dim REL8Hr As Single = Val(rectArrayPol(I + 2, 79))
 
                         If HQ.CV Then risk.CV = conc / REL8Hr * GLCAdjFactor
                         If HQ.CNS Then risk.CNS = conc / REL8Hr * GLCAdjFactor

@@ -1358,7 +1358,7 @@ Partial Module Main
 
             ' The summary row mirrors the second file's header: six identity columns, then the 14
             ' endpoint sums, then MAXHI.
-            Dim mlsSumStr As String = CStr(TotalMediChronic(m, 0) & mlsTempStr)
+            Dim mlsSumStr As String = TotalMediChronic(m, 0) & mlsTempStr
             mlsSumStr = mlsSumStr + TotalMediChronic(m, 1) & mlsTempStr
             mlsSumStr = mlsSumStr + TotalMediChronic(m, 2) & mlsTempStr
             mlsSumStr = mlsSumStr + TotalMediChronic(m, 3) & mlsTempStr
